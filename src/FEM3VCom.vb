@@ -1471,13 +1471,10 @@ Public Sub FileName(ByVal fxx As String, ByRef fxb As String)
 End Sub
 
 ''' <summary>
-''' Available physical memory in kilobytes, from the "Memory" performance counter.
+''' Available physical memory in kilobytes.
 ''' </summary>
 Public Function FreeMemoryGet() As Single
-    Dim myPC As New PerformanceCounter()
-    myPC.CategoryName = "Memory"
-    myPC.CounterName = "Available KBytes"
-    Return myPC.NextValue
+    Return My.Computer.Info.AvailablePhysicalMemory / 1024
 End Function
 
 ''' <summary>

@@ -2843,7 +2843,7 @@ Public Sub TmatrixCalE(ByVal xr As Single, ByVal yr As Single, ByVal zr As Singl
 End Sub
 
 ''' <summary>
-''' UFileA(0) holds the new name. If it is found in slots 2–6, it moves to slot 1 and the entries
+''' UFileA(0) holds the new name. If it is found in slots 1–6, it moves to slot 1 and the entries
 ''' above it shift down to fill its place. Otherwise all entries shift down one and slot 6 is
 ''' dropped. The list is saved at once.
 ''' </summary>
@@ -2851,7 +2851,7 @@ Public Sub UFileAddA()
     Dim J As Integer, k As Integer, Jold As Integer
     '
     Jold = 0
-    For J = 2 To 6
+    For J = 1 To 6
         If UFileA(J) = UFileA(0) Then
             For k = J - 1 To 0 Step -1
                 UFileA(k + 1) = UFileA(k)
@@ -2874,7 +2874,7 @@ Public Sub UFileAddB()
     Dim J As Integer, k As Integer, Jold As Integer
     '
     Jold = 0
-    For J = 2 To 6
+    For J = 1 To 6
         If UFileB(J) = UFileB(0) Then
             For k = J - 1 To 0 Step -1
                 UFileB(k + 1) = UFileB(k)

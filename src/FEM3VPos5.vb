@@ -69,7 +69,7 @@ Public Class FEM3VPos5
                     buf1 = buf.Split(",")
                     k1 = buf1(0)
                     If k1 = kset Then
-                        If KindVEqua = 0 Or (KindDamp = 0 And Ndamp = 0) Then
+                        If KindVEqua = 0 Then
                             EigenFreq = buf1(2)
                         Else
                             EigenFreq = buf1(4)

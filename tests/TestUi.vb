@@ -15,7 +15,7 @@ Public Module TestUi
     ''' Path of a file of tests/data, as copied beside the test assembly.
     ''' </summary>
     Public Function DataFile(ByVal name As String) As String
-        Return Path.Combine(Path.GetDirectoryName(GetType(TestUi).Assembly.Location), "data", name)
+        Return Path.Combine(Application.StartupPath, "data", name)
     End Function
 
     ''' <summary>

@@ -769,7 +769,8 @@ Public Sub DfileInputU(ByVal fxx As String, ByVal kind As Integer)
     '
     astr = reader.ReadLine.Split(",")
     KindVEqua = astr(1)
-    ' The damping kind and damper count lines exist only when KindVEqua = 1.
+    ' The damping kind and damper count lines exist only when KindVEqua = 1; otherwise both are 0,
+    ' as DfileOutU sets them.
     If KindVEqua = 1 Then
         '
         '   減衰設定区分
@@ -781,6 +782,8 @@ Public Sub DfileInputU(ByVal fxx As String, ByVal kind As Integer)
         '
         astr = reader.ReadLine.Split(",")
         Ndamp = astr(1)
+    Else
+        KindDamp = 0 : Ndamp = 0
     End If
     '
     '   行列の次数

@@ -65,6 +65,26 @@ Public Class AnalDat6Tests
     End Sub
 
     <Fact>
+    Public Sub MkFileIsReadAfterMckFileWithDamper()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim d As String = Path.GetDirectoryName(LoadBeamAndMass(menu, DialogResult.No))
+        Run(Sub() DfileOutU(Path.Combine(d, "mk.dat")))
+        KindVEqua = 1 : KindDamp = 0 : Ndamp = 1
+        ReDim KPdamp(1, 2), DataDamp(1, 4)
+        KPdamp(1, 1) = 9 : DataDamp(1, 4) = 100
+        Run(Sub() DfileOutU(Path.Combine(d, "mck.dat")))
+        For Each name As String In {"mck.dat", "mk.dat"}
+            menu.MenuFile0.PerformClick()
+            Opened(Of AnalDat6)().TextBox1.Text = Path.Combine(d, name)
+            Run(Sub() Opened(Of AnalDat6)().Button1.PerformClick())
+        Next
+        Assert.Null(Opened(Of AnalDat6)())
+        Assert.Equal(0, KindVEqua)
+        Assert.Equal(0, Ndamp)
+        Assert.Equal(144, Norder)
+    End Sub
+
+    <Fact>
     Public Sub EmptyNameOtherFileAndNothingToSaveGiveMessages()
         Dim menu As FEM3VMenu = StartMenu()
         Dim fv As String = Path.Combine(NewDir(), "none.dat")

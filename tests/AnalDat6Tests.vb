@@ -19,7 +19,10 @@ Public Class AnalDat6Tests
     <Fact>
     Public Sub MassMatrixIsSavedAndReadBack()
         Dim menu As FEM3VMenu = StartMenu()
-        Dim beam As String = LoadBeamAndMass(menu, DialogResult.Yes)
+        Dim beam As String = LoadBeamAndMass(menu, DialogResult.No)
+        ' FEM3Dデータ > 振動解析用ファイルへ保存
+        KindVEqua = 1
+        menu.MenuFileA2.PerformClick()
         Dim form As AnalDat6 = Opened(Of AnalDat6)()
         Dim fv As String = Path.Combine(Path.GetDirectoryName(beam), "beamV.dat")
         Assert.Equal("解析データファイルへの保存", form.Label1.Text)
@@ -39,6 +42,7 @@ Public Class AnalDat6Tests
             Assert.Equal(mass(i), RMmatrix(i), mass(i) * 0.000001)
         Next
         Assert.Equal(beam, Fstruct)
+        Assert.Equal(0, KindVEqua)
         Assert.Equal(0, KdataChange)
         Assert.Equal(fv, UFileB(1))
         ' 最近使用したファイル 1 opens the form with the same file.
@@ -60,6 +64,7 @@ Public Class AnalDat6Tests
             Run(Sub() Opened(Of AnalDat6)().Button1.PerformClick())
             Assert.Equal(backup, File.Exists(bak))
             menu.MenuItem2.PerformClick()
+            Assert.Equal(If(backup, "0", "1"), File.ReadAllLines(Path.Combine(DirOpen, "FEM3VMenu.tmp"))(0))
         Next
         Assert.Equal("プログラム名,FEM3Vib", File.ReadAllLines(bak)(0))
     End Sub

@@ -74,10 +74,10 @@ Public Module TestUi
     End Function
 
     ''' <summary>
-    ''' The open form of type T, or Nothing.
+    ''' The open form of type T, or Nothing. On Mono a form closed in its Load stays in OpenForms, disposed.
     ''' </summary>
     Public Function Opened(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().FirstOrDefault()
+        Return Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) Not f.IsDisposed)
     End Function
 
     Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick

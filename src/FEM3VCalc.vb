@@ -1,0 +1,206 @@
+Public Class FEM3VCalc
+    ''' <summary>
+    ''' Reads analysis file f (DfileInputU) and sets KindEigen from it: 0 for MK, 1 for MCK with
+    ''' proportional damping and no damper, 2 for any other MCK. Returns -1 when the file cannot be
+    ''' read; DfileInputU refuses a file of another program before Norder is read.
+    ''' </summary>
+    Friend Shared Function EigenKind(ByVal f As String) As Integer
+        Norder = 0
+        Try
+            DfileInputU(f, 1)
+        Catch e1 As Exception
+            Norder = 0
+        End Try
+        If Norder = 0 Then Return -1
+        If KindVEqua = 0 Then
+            KindEigen = 0
+        ElseIf KindDamp = 0 And Ndamp = 0 Then
+            KindEigen = 1
+        Else
+            KindEigen = 2
+        End If
+        Return KindEigen
+    End Function
+
+    ''' <summary>
+    ''' Reads analysis file f and its structure file as FEM3VPost.Button1_Click does, keeping the
+    ''' analysis file's title. Returns "" or the message naming the file that cannot be read.
+    ''' </summary>
+    Friend Shared Function FilesIn(ByVal f As String) As String
+        Dim str As String
+        If EigenKind(f) < 0 Then Return "入力データファイルを読み込めません！"
+        str = Title
+        Npoint = 0
+        Try
+            Dfile2InputU(Fstruct)
+        Catch e1 As Exception
+            Npoint = 0
+        End Try
+        Title = str
+        If Npoint = 0 Then Return "構造データファイルを読み込めません！"
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Automatic parameters (KindAuto 1), seen to converge with each method on the cantilever. The
+    ''' small matrix order NumLmax is 20, or 2 x Mset when larger, and at most Norder.
+    ''' </summary>
+    Friend Shared Sub AutoSet()
+        KindAuto = 1
+        NBalance = 10 : KindBalance = 0 : Kmax = 100000
+        RateEps = 0.0000001 : RateExe = 1 : KaddBalance = 1 : EpsT = 0.000001
+        NumLmax = Math.Min(Math.Max(20, 2 * Mset), Norder)
+    End Sub
+
+    ''' <summary>
+    ''' The largest Mset the method can give: Jacobi needs 2 x Mset &lt;= Norder (EigenSet reads 2 x
+    ''' Mset diagonal entries), Lanczos and Arnoldi 2 x Mset &lt;= NumLmax &lt;= Norder.
+    ''' </summary>
+    Friend Shared Function MsetMax() As Integer
+        If KindCalc = 0 Then Return Norder \ 2
+        If NumLmax > Norder Then Return 0
+        Return NumLmax \ 2
+    End Function
+
+    ''' <summary>
+    ''' Shows the automatic values for the current Norder and number of eigenvalues; the boxes are
+    ''' read only while 自動設定 is chosen.
+    ''' </summary>
+    Private Sub ParamShow()
+        For Each t As TextBox In New TextBox() {TextBox4, TextBox5, TextBox6, TextBox7, TextBox8, TextBox9, TextBox10, TextBox11}
+            t.ReadOnly = RadioButton6.Checked
+        Next
+        If RadioButton6.Checked = False Then Exit Sub
+        Mset = Val(TextBox3.Text)
+        AutoSet()
+        TextBox4.Text = NBalance : TextBox5.Text = KindBalance : TextBox6.Text = Kmax
+        TextBox7.Text = RateEps : TextBox8.Text = RateExe : TextBox9.Text = NumLmax
+        TextBox10.Text = KaddBalance : TextBox11.Text = EpsT
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Dim ff As String = ""
+        Fm = TextBox1.Text
+        Fy = TextBox2.Text
+        If Fm = "" Or Fy = "" Then
+            MsgBox("ファイル名が指定されていません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+            Exit Sub
+        End If
+        ff = FilesIn(Fm)
+        If ff <> "" Then
+            MsgBox(ff, MsgBoxStyle.OkOnly, "ファイルエラー")
+            Exit Sub
+        End If
+        For Each t As TextBox In New TextBox() {TextBox3, TextBox4, TextBox5, TextBox6, TextBox7, TextBox8, TextBox9, TextBox10, TextBox11}
+            If Not IsNumeric(t.Text) Then
+                MsgBox("数値でない入力があります！", MsgBoxStyle.OkOnly, "入力エラー")
+                Exit Sub
+            End If
+        Next
+        If RadioButton1.Checked Then
+            KindCalc = 0
+        ElseIf RadioButton2.Checked Then
+            KindCalc = 1
+        Else
+            KindCalc = 3
+        End If
+        If RadioButton4.Checked Then
+            KindOrder = -1
+        Else
+            KindOrder = 1
+        End If
+        Mset = TextBox3.Text
+        If RadioButton6.Checked Then
+            AutoSet()
+        Else
+            KindAuto = 0
+            NBalance = TextBox4.Text : KindBalance = TextBox5.Text : Kmax = TextBox6.Text
+            RateEps = TextBox7.Text : RateExe = TextBox8.Text : NumLmax = TextBox9.Text
+            KaddBalance = TextBox10.Text : EpsT = TextBox11.Text
+        End If
+        If Mset < 1 Or Mset > MsetMax() Then
+            ff = "固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数、2 × 固有値の数 ≦ "
+            If KindCalc > 0 Then ff = ff & "小行列の最大次数 ≦ "
+            MsgBox(ff & "行列の次数" & Str(Norder) & "）", MsgBoxStyle.OkOnly, "入力エラー")
+            Exit Sub
+        End If
+        '中間ファイル
+        FileName(Fm, ff)
+        FMid = ff & "-Mid.txt"
+        If RadioButton8.Checked Then
+            KMidFile = 0
+        ElseIf RadioButton9.Checked Then
+            KMidFile = 2
+        Else
+            KMidFile = 1
+            If Not System.IO.File.Exists(FMid) Then
+                MsgBox("中間ファイルが出力されていません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                Exit Sub
+            End If
+        End If
+        TmpFileOut()
+        ' FEM3VCal3_Load runs the whole calculation and writes the result file.
+        Dim fem3vcal31 As New FEM3VCal3()
+        fem3vcal31.Show()
+        Close()
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        Me.Close()
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        KfileOK = 0
+        OpenFileDialog1.Filter = "すべてのファイル(*.*)|*.*|データファイル(*.dat)|*.dat"
+        OpenFileDialog1.FilterIndex = 2
+        OpenFileDialog1.FileName = TextBox1.Text
+        OpenFileDialog1.ShowDialog()
+        If KfileOK > 0 Then TextBox1.Text = OpenFileDialog1.FileName
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        KfileOK = 0
+        OpenFileDialog1.Filter = "すべてのファイル(*.*)|*.*|" & "計算結果ファイル(*.rep)|*.rep"
+        OpenFileDialog1.FilterIndex = 2
+        OpenFileDialog1.FileName = TextBox2.Text
+        OpenFileDialog1.ShowDialog()
+        If KfileOK > 0 Then TextBox2.Text = OpenFileDialog1.FileName
+    End Sub
+
+    ''' <summary>
+    ''' A new input file name sets the result file to &lt;input&gt;.rep; an input file that can be
+    ''' read leaves only the methods that fit its type: Jacobi and Lanczos for KindEigen 0 and 1,
+    ''' Arnoldi for 2.
+    ''' </summary>
+    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
+        Dim str As String = ""
+        FileName(TextBox1.Text, str)
+        If str <> "" Then TextBox2.Text = str & ".rep"
+        If Not System.IO.File.Exists(TextBox1.Text) Then Exit Sub
+        If EigenKind(TextBox1.Text) < 0 Then Exit Sub
+        RadioButton1.Enabled = KindEigen < 2
+        RadioButton2.Enabled = KindEigen < 2
+        RadioButton3.Enabled = KindEigen = 2
+        If KindEigen = 2 Then
+            RadioButton3.Checked = True
+        ElseIf RadioButton3.Checked Then
+            RadioButton1.Checked = True
+        End If
+        ParamShow()
+    End Sub
+
+    Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged, RadioButton6.CheckedChanged
+        ParamShow()
+    End Sub
+
+    Private Sub FEM3VCalc_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The saved file names are read only when no input file is set yet.
+        If Fm = "" Then TmpFileIn()
+        TextBox1.Text = Fm
+        ParamShow()
+    End Sub
+
+    Private Sub OpenFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
+        KfileOK = 1
+    End Sub
+End Class

@@ -1,0 +1,160 @@
+Imports System.IO
+
+Public Class FEM3VCalcTests
+    Private Shared ReadOnly Expected() As Double = {42.5, 83.6, 263.8, 436.3}
+
+    ''' <summary>
+    ''' Analysis files of beam.dat (density 7850) made by the program in one new folder: MK, MCK
+    ''' with proportional damping, MCK with individual damping and a damper at the free end.
+    ''' </summary>
+    Friend Shared Function MakeFiles(ByVal menu As FEM3VMenu) As String()
+        Dim dir As String = Path.GetDirectoryName(AnalDat6Tests.LoadBeamAndMass(menu, DialogResult.No))
+        Dim files() As String = {Path.Combine(dir, "mk.dat"), Path.Combine(dir, "mckp.dat"), Path.Combine(dir, "mckd.dat")}
+        KindVEqua = 0
+        Run(Sub() DfileOutU(files(0)))
+        KindVEqua = 1 : KindDamp = 0 : Ndamp = 0 : CoeffM = 2 : CoeffK = 0.00001
+        Run(Sub() DfileOutU(files(1)))
+        KindDamp = 1 : Ndamp = 1
+        ReDim Cmatrix(Norder), KPdamp(1, 2), DataDamp(1, 4)
+        For i As Integer = 1 To Norder
+            Cmatrix(i) = 1
+        Next
+        KPdamp(1, 1) = 9 : DataDamp(1, 1) = 1 : DataDamp(1, 3) = -1 : DataDamp(1, 4) = 10
+        Run(Sub() DfileOutU(files(2)))
+        Return files
+    End Function
+
+    ''' <summary>
+    ''' The frequencies of the eigenvalue table of a result file (last field of each row).
+    ''' </summary>
+    Friend Shared Function RepFreq(ByVal rep As String) As Double()
+        Dim lines As List(Of String) = File.ReadAllLines(rep).ToList()
+        Dim i As Integer = lines.IndexOf("＜固有値＞") + 2
+        Return lines.Skip(i).TakeWhile(Function(s) Not s.StartsWith("---")).Select(Function(s) CDbl(s.Split(","c).Last())).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Opens 計算 > 固有値計算の実行, sets the input file, method (RadioButton1-3) and 4 eigenvalues,
+    ''' runs it and returns the messages.
+    ''' </summary>
+    Private Shared Function Calc(ByVal menu As FEM3VMenu, ByVal f As String, ByVal method As Func(Of FEM3VCalc, RadioButton)) As List(Of String)
+        menu.MenuCal.PerformClick()
+        Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
+        form.TextBox1.Text = f
+        form.TextBox3.Text = "4"
+        method(form).Checked = True
+        Return Run(Sub() form.Button1.PerformClick())
+    End Function
+
+    Friend Shared Sub AssertNear(ByVal want() As Double, ByVal got() As Double)
+        Assert.Equal(want.Length, got.Length)
+        For i As Integer = 0 To want.Length - 1
+            Assert.InRange(got(i), want(i) * 0.97, want(i) * 1.03)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub EachMethodGivesTheCantileverFrequencies()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim files() As String = MakeFiles(menu)
+        Dim pairs() As Double = Expected.SelectMany(Function(v) {v, v}).ToArray()
+        ' MK: Jacobi and Lanczos; MCK proportional: Jacobi gives the damped pairs; MCK with a damper:
+        ' Arnoldi only, whose automatic parameters give the pairs but not these values on this model.
+        Dim jacobi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton1
+        Dim lanczos As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton2
+        Dim arnoldi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton3
+        For Each c In {Tuple.Create(0, jacobi, Expected), Tuple.Create(0, lanczos, Expected), Tuple.Create(1, jacobi, pairs), Tuple.Create(2, arnoldi, CType(Nothing, Double()))}
+            Dim shown = Calc(menu, files(c.Item1), c.Item2)
+            Assert.Single(shown)
+            Dim rows() As String = shown(0).Split({vbCrLf}, StringSplitOptions.None)
+            Assert.Equal("計算確認|計算が終了しました。", rows(0))
+            Dim rep() As Double = RepFreq(Path.ChangeExtension(files(c.Item1), ".rep"))
+            If c.Item3 Is Nothing Then
+                Assert.Equal(8, rep.Length)
+                Assert.All(Enumerable.Range(0, 4), Sub(i) Assert.Equal(rep(2 * i), rep(2 * i + 1)))
+            Else
+                AssertNear(c.Item3, rows.Skip(2).Select(Function(s) CDbl(s.Split(","c)(1))).ToArray())
+                AssertNear(c.Item3, rep)
+            End If
+            Assert.Null(Opened(Of FEM3VCalc)())
+        Next
+        Assert.Equal(3, KindCalc)
+        Assert.Equal(2, KindEigen)
+        ' The methods offered follow the input file's type.
+        menu.MenuCal.PerformClick()
+        Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
+        Assert.Equal(files(2), form.TextBox1.Text)
+        Assert.False(form.RadioButton1.Enabled Or form.RadioButton2.Enabled)
+        form.TextBox1.Text = files(1)
+        Assert.True(form.RadioButton1.Checked And form.RadioButton2.Enabled)
+        Assert.False(form.RadioButton3.Enabled)
+        Assert.Equal(Path.ChangeExtension(files(1), ".rep"), form.TextBox2.Text)
+        form.Close()
+    End Sub
+
+    <Fact>
+    Public Sub IntermediateFileRoundTripGivesTheSameEigenvaluesWithUserParameters()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim f As String = MakeFiles(menu)(0)
+        Dim rep As String = Path.ChangeExtension(f, ".rep")
+        Dim eigen As New List(Of String)
+        ' 書き出し with automatic parameters, then 読み込み with user parameters.
+        For Each user As Boolean In {False, True}
+            menu.MenuCal.PerformClick()
+            Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
+            form.TextBox1.Text = f
+            form.TextBox3.Text = "4"
+            form.RadioButton2.Checked = True
+            form.RadioButton7.Checked = user
+            form.RadioButton9.Checked = Not user
+            form.RadioButton10.Checked = user
+            Assert.Equal(Not user, form.TextBox4.ReadOnly)
+            If user Then form.TextBox4.Text = "7"
+            Assert.Single(Run(Sub() form.Button1.PerformClick()))
+            Dim lines() As String = File.ReadAllLines(rep)
+            Assert.Contains(If(user, "＜パラメーター条件＞ユーザー指定", "＜パラメーター条件＞自動設定"), lines)
+            Assert.Contains("バランス処理１回当りのループ回数," & Str(If(user, 7, 10)), lines)
+            eigen.Add(String.Join("|", lines.SkipWhile(Function(s) s <> "＜固有値＞").Take(6)))
+        Next
+        Assert.True(File.Exists(Path.ChangeExtension(f, Nothing) & "-Mid.txt"))
+        Assert.Equal(eigen(0), eigen(1))
+        AssertNear(Expected, RepFreq(rep))
+    End Sub
+
+    <Fact>
+    Public Sub BadEntriesGiveAMessageAndNothingRuns()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim f As String = MakeFiles(menu)(0)
+        Dim lines() As String = File.ReadAllLines(f)
+        Dim nostruct As String = Path.Combine(NewDir(), "nostruct.dat")
+        lines(1) = "［FEM3D構造ﾌｧｲﾙ］," & Path.Combine(NewDir(), "beam.dat")
+        File.WriteAllLines(nostruct, lines)
+        menu.MenuCal.PerformClick()
+        Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
+        ' input file, number of eigenvalues, method (1 Jacobi, 2 Lanczos), NumLmax, intermediate file (8 none, 10 read)
+        Dim cases = {Tuple.Create("", "4", 1, "20", 8), Tuple.Create(f & "x", "4", 1, "20", 8), Tuple.Create(Fstruct, "4", 1, "20", 8),
+                     Tuple.Create(nostruct, "4", 1, "20", 8), Tuple.Create(f, "x", 1, "20", 8), Tuple.Create(f, "0", 1, "20", 8),
+                     Tuple.Create(f, "73", 1, "20", 8), Tuple.Create(f, "11", 2, "20", 8), Tuple.Create(f, "4", 2, "145", 8), Tuple.Create(f, "4", 1, "20", 10)}
+        Dim shown As New List(Of String)
+        For Each c In cases
+            shown.AddRange(Run(Sub()
+                                   form.TextBox1.Text = c.Item1
+                                   form.TextBox3.Text = c.Item2
+                                   CType(form.GroupBox1.Controls("RadioButton" & c.Item3), RadioButton).Checked = True
+                                   form.RadioButton7.Checked = True
+                                   form.TextBox9.Text = c.Item4
+                                   CType(form.GroupBox4.Controls("RadioButton" & c.Item5), RadioButton).Checked = True
+                                   form.Button1.PerformClick()
+                               End Sub))
+        Next
+        Dim range As String = "入力エラー|固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数、2 × 固有値の数 ≦ "
+        Assert.Equal({"ファイルエラー|ファイル名が指定されていません！", "ファイルエラー|入力データファイルを読み込めません！",
+                      "データエラー|データファイルが違います！", "データエラー|データファイルが違います！", "ファイルエラー|入力データファイルを読み込めません！",
+                      "ファイルエラー|構造データファイルを読み込めません！", "入力エラー|数値でない入力があります！",
+                      range & "行列の次数 144）", range & "行列の次数 144）", range & "小行列の最大次数 ≦ 行列の次数 144）",
+                      range & "小行列の最大次数 ≦ 行列の次数 144）", "ファイルエラー|中間ファイルが出力されていません！"}, shown)
+        Assert.Same(form, Opened(Of FEM3VCalc)())
+        Assert.False(File.Exists(Path.ChangeExtension(f, ".rep")))
+        form.Close()
+    End Sub
+End Class

@@ -1,0 +1,76 @@
+Imports System.IO
+
+Public Class FEM3VPostTests
+    ''' <summary>
+    ''' 計算 > 固有値計算の実行 of analysis file f with Jacobi's method and 4 eigenvalues; returns the
+    ''' result file.
+    ''' </summary>
+    Private Shared Function Calc(ByVal menu As FEM3VMenu, ByVal f As String) As String
+        menu.MenuCal.PerformClick()
+        Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
+        form.TextBox1.Text = f
+        form.TextBox3.Text = "4"
+        Run(Sub() form.Button1.PerformClick())
+        Return Path.ChangeExtension(f, ".rep")
+    End Function
+
+    ''' <summary>
+    ''' 後処理 > item with input file f and result file rep, then 設定.
+    ''' </summary>
+    Private Shared Function Post(ByVal item As MenuItem, ByVal f As String, ByVal rep As String, ByVal ParamArray answers() As DialogResult) As List(Of String)
+        item.PerformClick()
+        Dim form As FEM3VPost = Opened(Of FEM3VPost)()
+        form.TextBox1.Text = f
+        form.TextBox2.Text = rep
+        Return Run(Sub() form.Button1.PerformClick(), answers)
+    End Function
+
+    <Fact>
+    Public Sub ModeDrawingOfProportionalDampingShowsTheNaturalFrequency()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim mckp As String = FEM3VCalcTests.MakeFiles(menu)(1)
+        Dim rep As String = Calc(menu, mckp)
+        Post(menu.MenuDisp, mckp, rep)
+        Dim pos5 As FEM3VPos5 = Opened(Of FEM3VPos5)()
+        ' 減衰のある解は対の奇数番号だけ
+        pos5.TextBox1.Text = "2"
+        Assert.Equal({"設定エラー|偶数番号は設定できません！"}, Run(Sub() pos5.Button1.PerformClick()))
+        pos5.TextBox1.Text = "3"
+        Run(Sub() pos5.Button1.PerformClick())
+        Dim pos6 As FEM3VPos6 = Opened(Of FEM3VPos6)()
+        ' 2 番目の固有振動数 83.6 Hz（虚数部 525 rad/s ではない）
+        Assert.InRange(EigenFreq, 81.0F, 86.0F)
+        Assert.Contains("固有振動数＝" & Str(EigenFreq), pos6.Label1.Text)
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MidFileIsDeletedOnlyAfterConfirmation()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim fv As String = Path.Combine(NewDir(), "beamV.dat")
+        Dim mid As String = Path.Combine(Path.GetDirectoryName(fv), "beamV-Mid.txt")
+        File.WriteAllText(mid, "")
+        Post(menu.MenuMidFile, fv, "", DialogResult.No)
+        Assert.True(File.Exists(mid))
+        Opened(Of FEM3VPost)().Close()
+        Dim shown = Post(menu.MenuMidFile, fv, "", DialogResult.Yes, DialogResult.OK)
+        Assert.Equal({"削除の確認|" & mid & Cr & "を削除してよろしいですか？", "処理終了|中間ファイルを削除しました！"}, shown)
+        Assert.False(File.Exists(mid))
+        Assert.Equal({"ファイルエラー|中間ファイルが出力されていません！"}, Post(menu.MenuMidFile, fv, ""))
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub KeyValuesOfAResultFileAreShownAndCopied()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim mk As String = FEM3VCalcTests.MakeFiles(menu)(0)
+        Dim rep As String = Calc(menu, mk)
+        Dim shown = Post(menu.MenuPostKD, mk, rep, DialogResult.Yes)
+        Assert.Single(shown)
+        Dim rows() As String = shown(0).Split({Cr}, StringSplitOptions.None)
+        Assert.Equal({"解析結果の主要値表示|Cantilever test beam", "No.、  固有値、  固有振動数、  検証誤差比"}, rows.Take(2))
+        Assert.InRange(CDbl(rows(2).Split(","c)(2)), 41.2, 43.8)
+        Assert.StartsWith("Cantilever test beam" & Cr & "No.", Clipboard.GetText())
+        menu.Close()
+    End Sub
+End Class

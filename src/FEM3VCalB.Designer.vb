@@ -68,7 +68,7 @@ Partial Class FEM3VCalB
         '
         'ListBox1
         '
-        Me.ListBox1.ItemHeight = 12
+        Me.ListBox1.ItemHeight = 16
         Me.ListBox1.Location = New System.Drawing.Point(16, 52)
         Me.ListBox1.Name = "ListBox1"
         Me.ListBox1.Size = New System.Drawing.Size(400, 124)
@@ -101,7 +101,7 @@ Partial Class FEM3VCalB
         Me.GroupBox1.Controls.Add(Me.Label3)
         Me.GroupBox1.Location = New System.Drawing.Point(16, 188)
         Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(200, 100)
+        Me.GroupBox1.Size = New System.Drawing.Size(248, 100)
         Me.GroupBox1.TabIndex = 4
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "計算方法"
@@ -126,19 +126,19 @@ Partial Class FEM3VCalB
         '
         'Label3
         '
-        Me.Label3.Location = New System.Drawing.Point(8, 66)
+        Me.Label3.Location = New System.Drawing.Point(8, 72)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(184, 28)
+        Me.Label3.Size = New System.Drawing.Size(236, 16)
         Me.Label3.TabIndex = 7
-        Me.Label3.Text = "（個別減衰・ダンパー付きのＭＣＫ型はアーノルディ法）"
+        Me.Label3.Text = "（減衰の個別設定・ダンパーはアーノルディ法）"
         '
         'GroupBox2
         '
         Me.GroupBox2.Controls.Add(Me.RadioButton3)
         Me.GroupBox2.Controls.Add(Me.RadioButton4)
-        Me.GroupBox2.Location = New System.Drawing.Point(232, 188)
+        Me.GroupBox2.Location = New System.Drawing.Point(280, 188)
         Me.GroupBox2.Name = "GroupBox2"
-        Me.GroupBox2.Size = New System.Drawing.Size(136, 100)
+        Me.GroupBox2.Size = New System.Drawing.Size(120, 100)
         Me.GroupBox2.TabIndex = 8
         Me.GroupBox2.TabStop = False
         Me.GroupBox2.Text = "固有値の順序"
@@ -163,7 +163,7 @@ Partial Class FEM3VCalB
         '
         'Label2
         '
-        Me.Label2.Location = New System.Drawing.Point(384, 210)
+        Me.Label2.Location = New System.Drawing.Point(416, 196)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(80, 16)
         Me.Label2.TabIndex = 11
@@ -171,9 +171,9 @@ Partial Class FEM3VCalB
         '
         'TextBox1
         '
-        Me.TextBox1.Location = New System.Drawing.Point(464, 208)
+        Me.TextBox1.Location = New System.Drawing.Point(416, 218)
         Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(48, 19)
+        Me.TextBox1.Size = New System.Drawing.Size(64, 19)
         Me.TextBox1.TabIndex = 12
         Me.TextBox1.Text = "5"
         '

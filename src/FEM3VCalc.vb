@@ -42,14 +42,19 @@ Public Class FEM3VCalc
     End Function
 
     ''' <summary>
-    ''' Automatic parameters (KindAuto 1), seen to converge with each method on the cantilever. The
-    ''' small matrix order NumLmax is 20, or 2 x Mset when larger, and at most Norder.
+    ''' Automatic parameters (KindAuto 1) for KindCalc, seen to converge with each method on the
+    ''' cantilever. The small matrix order NumLmax is 30, or 4 x Mset when larger, at most Norder
+    ''' (with 20 Arnoldi's fourth pair is not converged). Arnoldi's double QR takes at most 1000
+    ''' steps per eigenvalue (a Jacobi step rotates one element per 10 rows, so Jacobi needs far
+    ''' more); the random balancing of the small matrix (KaddBalance) and a looser RateEps than
+    ''' 1E-10 were seen to spoil its eigenvalues.
     ''' </summary>
     Friend Shared Sub AutoSet()
         KindAuto = 1
         NBalance = 10 : KindBalance = 0 : Kmax = 100000
-        RateEps = 0.0000001 : RateExe = 1 : KaddBalance = 1 : EpsT = 0.000001
-        NumLmax = Math.Min(Math.Max(20, 2 * Mset), Norder)
+        If KindCalc = 3 Then Kmax = 1000
+        RateEps = 0.0000000001 : RateExe = 1 : KaddBalance = 0 : EpsT = 0.000001
+        NumLmax = Math.Min(Math.Max(30, 4 * Mset), Norder)
     End Sub
 
     ''' <summary>
@@ -63,14 +68,15 @@ Public Class FEM3VCalc
     End Function
 
     ''' <summary>
-    ''' Shows the automatic values for the current Norder and number of eigenvalues; the boxes are
-    ''' read only while 自動設定 is chosen.
+    ''' Shows the automatic values for the current Norder, method and number of eigenvalues; the
+    ''' boxes are read only while 自動設定 is chosen.
     ''' </summary>
     Private Sub ParamShow()
         For Each t As TextBox In New TextBox() {TextBox4, TextBox5, TextBox6, TextBox7, TextBox8, TextBox9, TextBox10, TextBox11}
             t.ReadOnly = RadioButton6.Checked
         Next
         If RadioButton6.Checked = False Then Exit Sub
+        KindCalc = KindCalcOf()
         Mset = Val(TextBox3.Text)
         AutoSet()
         TextBox4.Text = NBalance : TextBox5.Text = KindBalance : TextBox6.Text = Kmax
@@ -78,17 +84,23 @@ Public Class FEM3VCalc
         TextBox10.Text = KaddBalance : TextBox11.Text = EpsT
     End Sub
 
+    Private Function KindCalcOf() As Integer
+        If RadioButton1.Checked Then Return 0
+        If RadioButton2.Checked Then Return 1
+        Return 3
+    End Function
+
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim ff As String = ""
+        Dim str As String = ""
         Fm = TextBox1.Text
         Fy = TextBox2.Text
         If Fm = "" Or Fy = "" Then
             MsgBox("ファイル名が指定されていません！", MsgBoxStyle.OkOnly, "ファイルエラー")
             Exit Sub
         End If
-        ff = FilesIn(Fm)
-        If ff <> "" Then
-            MsgBox(ff, MsgBoxStyle.OkOnly, "ファイルエラー")
+        str = FilesIn(Fm)
+        If str <> "" Then
+            MsgBox(str, MsgBoxStyle.OkOnly, "ファイルエラー")
             Exit Sub
         End If
         For Each t As TextBox In New TextBox() {TextBox3, TextBox4, TextBox5, TextBox6, TextBox7, TextBox8, TextBox9, TextBox10, TextBox11}
@@ -97,13 +109,7 @@ Public Class FEM3VCalc
                 Exit Sub
             End If
         Next
-        If RadioButton1.Checked Then
-            KindCalc = 0
-        ElseIf RadioButton2.Checked Then
-            KindCalc = 1
-        Else
-            KindCalc = 3
-        End If
+        KindCalc = KindCalcOf()
         If RadioButton4.Checked Then
             KindOrder = -1
         Else
@@ -119,14 +125,14 @@ Public Class FEM3VCalc
             KaddBalance = TextBox10.Text : EpsT = TextBox11.Text
         End If
         If Mset < 1 Or Mset > MsetMax() Then
-            ff = "固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数、2 × 固有値の数 ≦ "
-            If KindCalc > 0 Then ff = ff & "小行列の最大次数 ≦ "
-            MsgBox(ff & "行列の次数" & Str(Norder) & "）", MsgBoxStyle.OkOnly, "入力エラー")
+            str = "固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数、2 × 固有値の数 ≦ "
+            If KindCalc > 0 Then str = str & "小行列の最大次数 ≦ "
+            MsgBox(str & "行列の次数 " & Norder & "）", MsgBoxStyle.OkOnly, "入力エラー")
             Exit Sub
         End If
         '中間ファイル
-        FileName(Fm, ff)
-        FMid = ff & "-Mid.txt"
+        FileName(Fm, str)
+        FMid = str & "-Mid.txt"
         If RadioButton8.Checked Then
             KMidFile = 0
         ElseIf RadioButton9.Checked Then
@@ -189,7 +195,7 @@ Public Class FEM3VCalc
         ParamShow()
     End Sub
 
-    Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged, RadioButton6.CheckedChanged
+    Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged, RadioButton6.CheckedChanged, RadioButton3.CheckedChanged
         ParamShow()
     End Sub
 

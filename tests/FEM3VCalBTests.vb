@@ -18,7 +18,7 @@ Public Class FEM3VCalBTests
         Assert.Equal(1, Kfinish)
         Assert.Null(Opened(Of FEM3VCalB)())
         Assert.Equal(File.ReadAllLines(rep2)(3), "計算方法：アーノルディ法")
-        Assert.Equal(8, FEM3VCalcTests.RepFreq(rep2).Length)
+        FEM3VCalcTests.AssertNear({42.5, 42.5, 83.6, 83.6, 263.8, 263.8, 436.3, 436.3}, FEM3VCalcTests.RepFreq(rep2))
         FEM3VCalcTests.AssertNear({42.5, 83.6, 263.8, 436.3}, FEM3VCalcTests.RepFreq(rep0))
     End Sub
 End Class

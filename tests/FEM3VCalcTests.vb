@@ -58,28 +58,21 @@ Public Class FEM3VCalcTests
         Dim menu As FEM3VMenu = StartMenu()
         Dim files() As String = MakeFiles(menu)
         Dim pairs() As Double = Expected.SelectMany(Function(v) {v, v}).ToArray()
-        ' MK: Jacobi and Lanczos; MCK proportional: Jacobi gives the damped pairs; MCK with a damper:
-        ' Arnoldi only, whose automatic parameters give the pairs but not these values on this model.
+        ' MK: Jacobi and Lanczos; MCK proportional: Jacobi gives the damped pairs; MCK with a
+        ' damper: Arnoldi, the only method offered.
         Dim jacobi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton1
         Dim lanczos As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton2
         Dim arnoldi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton3
-        For Each c In {Tuple.Create(0, jacobi, Expected), Tuple.Create(0, lanczos, Expected), Tuple.Create(1, jacobi, pairs), Tuple.Create(2, arnoldi, CType(Nothing, Double()))}
+        For Each c In {Tuple.Create(0, jacobi, Expected), Tuple.Create(0, lanczos, Expected), Tuple.Create(1, jacobi, pairs), Tuple.Create(2, arnoldi, pairs)}
             Dim shown = Calc(menu, files(c.Item1), c.Item2)
             Assert.Single(shown)
             Dim rows() As String = shown(0).Split({vbCrLf}, StringSplitOptions.None)
             Assert.Equal("計算確認|計算が終了しました。", rows(0))
-            Dim rep() As Double = RepFreq(Path.ChangeExtension(files(c.Item1), ".rep"))
-            If c.Item3 Is Nothing Then
-                Assert.Equal(8, rep.Length)
-                Assert.All(Enumerable.Range(0, 4), Sub(i) Assert.Equal(rep(2 * i), rep(2 * i + 1)))
-            Else
-                AssertNear(c.Item3, rows.Skip(2).Select(Function(s) CDbl(s.Split(","c)(1))).ToArray())
-                AssertNear(c.Item3, rep)
-            End If
+            AssertNear(c.Item3, rows.Skip(2).Select(Function(s) CDbl(s.Split(","c)(1))).ToArray())
+            AssertNear(c.Item3, RepFreq(Path.ChangeExtension(files(c.Item1), ".rep")))
             Assert.Null(Opened(Of FEM3VCalc)())
         Next
-        Assert.Equal(3, KindCalc)
-        Assert.Equal(2, KindEigen)
+        Assert.Equal("計算方法：アーノルディ法", File.ReadAllLines(Path.ChangeExtension(files(2), ".rep"))(3))
         ' The methods offered follow the input file's type.
         menu.MenuCal.PerformClick()
         Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
@@ -116,7 +109,9 @@ Public Class FEM3VCalcTests
             Assert.Contains("バランス処理１回当りのループ回数," & Str(If(user, 7, 10)), lines)
             eigen.Add(String.Join("|", lines.SkipWhile(Function(s) s <> "＜固有値＞").Take(6)))
         Next
-        Assert.True(File.Exists(Path.ChangeExtension(f, Nothing) & "-Mid.txt"))
+        Assert.Equal(1, KMidFile)
+        Assert.Equal(Path.ChangeExtension(f, Nothing) & "-Mid.txt", FMid)
+        Assert.True(File.Exists(FMid))
         Assert.Equal(eigen(0), eigen(1))
         AssertNear(Expected, RepFreq(rep))
     End Sub
@@ -126,13 +121,14 @@ Public Class FEM3VCalcTests
         Dim menu As FEM3VMenu = StartMenu()
         Dim f As String = MakeFiles(menu)(0)
         Dim lines() As String = File.ReadAllLines(f)
+        Dim beam As String = Fstruct
         Dim nostruct As String = Path.Combine(NewDir(), "nostruct.dat")
         lines(1) = "［FEM3D構造ﾌｧｲﾙ］," & Path.Combine(NewDir(), "beam.dat")
         File.WriteAllLines(nostruct, lines)
         menu.MenuCal.PerformClick()
         Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
         ' input file, number of eigenvalues, method (1 Jacobi, 2 Lanczos), NumLmax, intermediate file (8 none, 10 read)
-        Dim cases = {Tuple.Create("", "4", 1, "20", 8), Tuple.Create(f & "x", "4", 1, "20", 8), Tuple.Create(Fstruct, "4", 1, "20", 8),
+        Dim cases = {Tuple.Create("", "4", 1, "20", 8), Tuple.Create(f & "x", "4", 1, "20", 8), Tuple.Create(beam, "4", 1, "20", 8),
                      Tuple.Create(nostruct, "4", 1, "20", 8), Tuple.Create(f, "x", 1, "20", 8), Tuple.Create(f, "0", 1, "20", 8),
                      Tuple.Create(f, "73", 1, "20", 8), Tuple.Create(f, "11", 2, "20", 8), Tuple.Create(f, "4", 2, "145", 8), Tuple.Create(f, "4", 1, "20", 10)}
         Dim shown As New List(Of String)

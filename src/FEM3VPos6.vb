@@ -1098,7 +1098,6 @@ Public Class FEM3VPos6
         gr.DrawString(s1, ff2, bsh, 20, 100)
         ' The unzoomed bitmap is printed at a fixed 600×450, whatever the on-screen size or zoom.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
-        gr.Dispose()
 
 	End Sub
 

@@ -3,7 +3,7 @@ Public Class E3DPlaneCutTests
     ''' Makes the analysis file beamV.dat and its result beamV.rep of beam.dat with the program's own
     ''' code, then opens the drawing of eigenvalue 1 through 後処理 > 変位モード図の作画.
     ''' </summary>
-    Private Function OpenDrawing(ByVal menu As FEM3VMenu) As FEM3VPos6
+    Friend Shared Function OpenDrawing(ByVal menu As FEM3VMenu) As FEM3VPos6
         Dim d As String = NewDir()
         Fstruct = IO.Path.Combine(d, "beam.dat")
         IO.File.Copy(DataFile("beam.dat"), Fstruct)

@@ -45,6 +45,28 @@ Public Class FEM3VPostTests
     End Sub
 
     <Fact>
+    Public Sub PrintedPageKeepsItsGraphicsForThePrintController()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim pos6 As FEM3VPos6 = E3DPlaneCutTests.OpenDrawing(menu)
+        ' Print() needs an installed printer under Mono: the page is raised as Print() raises it, on a bitmap.
+        Using page As New Bitmap(850, 1100), g As Graphics = Graphics.FromImage(page)
+            g.Clear(Color.White)
+            Dim e As New Printing.PrintPageEventArgs(g, New Rectangle(0, 0, 850, 1100), New Rectangle(0, 0, 850, 1100), Nothing)
+            GetType(Printing.PrintDocument).GetMethod("OnPrintPage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pos6.PrintDocument1, {e})
+            ' The print controller ends the page through e.Graphics after the handler (a disposed one crashes Mono).
+            g.ReleaseHdc(g.GetHdc())
+            Dim drawn As Integer = 0
+            For x As Integer = 20 To 619 Step 3
+                For y As Integer = 120 To 569 Step 3
+                    If page.GetPixel(x, y).ToArgb() <> Color.White.ToArgb() Then drawn += 1
+                Next
+            Next
+            Assert.InRange(drawn, 50, 30000)
+        End Using
+        menu.Close()
+    End Sub
+
+    <Fact>
     Public Sub MidFileIsDeletedOnlyAfterConfirmation()
         Dim menu As FEM3VMenu = StartMenu()
         Dim fv As String = Path.Combine(NewDir(), "beamV.dat")

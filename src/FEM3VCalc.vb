@@ -43,18 +43,24 @@ Public Class FEM3VCalc
 
     ''' <summary>
     ''' Automatic parameters (KindAuto 1) for KindCalc, seen to converge with each method on the
-    ''' cantilever. The small matrix order NumLmax is 30, or 4 x Mset when larger, at most Norder
-    ''' (with 20 Arnoldi's fourth pair is not converged). Arnoldi's double QR takes at most 1000
-    ''' steps per eigenvalue (a Jacobi step rotates one element per 10 rows, so Jacobi needs far
-    ''' more); the random balancing of the small matrix (KaddBalance) and a looser RateEps than
-    ''' 1E-10 were seen to spoil its eigenvalues.
+    ''' cantilever. The small matrix order NumLmax is 30, or 4 x Mset when larger, at most Norder.
+    ''' Arnoldi: FEM3VCal3's double QR forms B = A^2 - s*A + p*I explicitly, so where B is nearly
+    ''' singular Q*A*Q^T leaves entries below the sub-diagonal that the deflation never looks at,
+    ''' and a block that does not converge in Kmax steps is taken as it is. Every Givens rotation
+    ''' is therefore applied (RateExe 0), with RateEps 1E-14, Kmax 1000 and order 34, the values
+    ''' that gave the dense eigenvalues on cantilevers damped at one node, everywhere or by a
+    ''' damper. The balancing (KindBalance, KaddBalance) draws on Rnd and its results vary from
+    ''' run to run, so it stays off.
     ''' </summary>
     Friend Shared Sub AutoSet()
         KindAuto = 1
         NBalance = 10 : KindBalance = 0 : Kmax = 100000
-        If KindCalc = 3 Then Kmax = 1000
         RateEps = 0.0000000001 : RateExe = 1 : KaddBalance = 0 : EpsT = 0.000001
         NumLmax = Math.Min(Math.Max(30, 4 * Mset), Norder)
+        If KindCalc = 3 Then
+            Kmax = 1000 : RateEps = 1.0E-14 : RateExe = 0
+            NumLmax = Math.Min(Math.Max(34, 4 * Mset), Norder)
+        End If
     End Sub
 
     ''' <summary>
@@ -145,7 +151,9 @@ Public Class FEM3VCalc
             End If
         End If
         TmpFileOut()
-        ' FEM3VCal3_Load runs the whole calculation and writes the result file.
+        ' FEM3VCal3_Load runs the whole calculation and writes the result file. The form is hidden
+        ' meanwhile: its boxes would change Mset and the parameters that the calculation reads.
+        Hide()
         Dim fem3vcal31 As New FEM3VCal3()
         fem3vcal31.Show()
         Close()

@@ -8,7 +8,7 @@ Public Class FEM3VCalBTests
         Dim gone As String = Path.Combine(NewDir(), "gone.dat")
         menu.MenuCalB.PerformClick()
         Dim form As FEM3VCalB = Opened(Of FEM3VCalB)()
-        ' MCK with a damper (Arnoldi), a removed file, then MK (Jacobi).
+        ' MCK damped at one node (Arnoldi), a removed file, then MK (Jacobi).
         form.ListBox1.Items.AddRange({files(2), gone, files(0)})
         form.TextBox1.Text = "4"
         Dim shown = Run(Sub() form.Button1.PerformClick())

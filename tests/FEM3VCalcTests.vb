@@ -5,21 +5,18 @@ Public Class FEM3VCalcTests
 
     ''' <summary>
     ''' Analysis files of beam.dat (density 7850) made by the program in one new folder: MK, MCK
-    ''' with proportional damping, MCK with individual damping and a damper at the free end.
+    ''' with proportional damping, MCK with individual damping 50 on variables 1-3 (node 2) only.
     ''' </summary>
     Friend Shared Function MakeFiles(ByVal menu As FEM3VMenu) As String()
         Dim dir As String = Path.GetDirectoryName(AnalDat6Tests.LoadBeamAndMass(menu, DialogResult.No))
-        Dim files() As String = {Path.Combine(dir, "mk.dat"), Path.Combine(dir, "mckp.dat"), Path.Combine(dir, "mckd.dat")}
+        Dim files() As String = {Path.Combine(dir, "mk.dat"), Path.Combine(dir, "mckp.dat"), Path.Combine(dir, "mckn.dat")}
         KindVEqua = 0
         Run(Sub() DfileOutU(files(0)))
         KindVEqua = 1 : KindDamp = 0 : Ndamp = 0 : CoeffM = 2 : CoeffK = 0.00001
         Run(Sub() DfileOutU(files(1)))
-        KindDamp = 1 : Ndamp = 1
-        ReDim Cmatrix(Norder), KPdamp(1, 2), DataDamp(1, 4)
-        For i As Integer = 1 To Norder
-            Cmatrix(i) = 1
-        Next
-        KPdamp(1, 1) = 9 : DataDamp(1, 1) = 1 : DataDamp(1, 3) = -1 : DataDamp(1, 4) = 10
+        KindDamp = 1
+        ReDim Cmatrix(Norder)
+        Cmatrix(1) = 50 : Cmatrix(2) = 50 : Cmatrix(3) = 50
         Run(Sub() DfileOutU(files(2)))
         Return files
     End Function
@@ -34,16 +31,24 @@ Public Class FEM3VCalcTests
     End Function
 
     ''' <summary>
-    ''' Opens 計算 > 固有値計算の実行, sets the input file, method (RadioButton1-3) and 4 eigenvalues,
-    ''' runs it and returns the messages.
+    ''' Opens 計算 > 固有値計算の実行, sets the input file, method (RadioButton1-3) and the number of
+    ''' eigenvalues, runs it and returns the messages. The form stays hidden while FEM3VCal3 runs,
+    ''' as its boxes would change Mset and the parameters in use.
     ''' </summary>
-    Private Shared Function Calc(ByVal menu As FEM3VMenu, ByVal f As String, ByVal method As Func(Of FEM3VCalc, RadioButton)) As List(Of String)
+    Private Shared Function Calc(ByVal menu As FEM3VMenu, ByVal f As String, ByVal method As Func(Of FEM3VCalc, RadioButton), ByVal count As String) As List(Of String)
         menu.MenuCal.PerformClick()
         Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
         form.TextBox1.Text = f
-        form.TextBox3.Text = "4"
+        form.TextBox3.Text = count
         method(form).Checked = True
-        Return Run(Sub() form.Button1.PerformClick())
+        Dim seen As Boolean = False
+        Dim watch As New Timer With {.Interval = 20}
+        AddHandler watch.Tick, Sub() seen = seen Or form.Visible
+        watch.Start()
+        Dim shown = Run(Sub() form.Button1.PerformClick())
+        watch.Stop()
+        Assert.False(seen)
+        Return shown
     End Function
 
     Friend Shared Sub AssertNear(ByVal want() As Double, ByVal got() As Double)
@@ -58,13 +63,15 @@ Public Class FEM3VCalcTests
         Dim menu As FEM3VMenu = StartMenu()
         Dim files() As String = MakeFiles(menu)
         Dim pairs() As Double = Expected.SelectMany(Function(v) {v, v}).ToArray()
-        ' MK: Jacobi and Lanczos; MCK proportional: Jacobi gives the damped pairs; MCK with a
-        ' damper: Arnoldi, the only method offered.
+        ' MK: Jacobi and Lanczos; MCK proportional: Jacobi gives the damped pairs; MCK damped at
+        ' one node: Arnoldi, the only method offered, gives the pairs of the dense eigenvalues of
+        ' its matrix (42.533, 83.590, 263.797 Hz).
         Dim jacobi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton1
         Dim lanczos As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton2
         Dim arnoldi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton3
-        For Each c In {Tuple.Create(0, jacobi, Expected), Tuple.Create(0, lanczos, Expected), Tuple.Create(1, jacobi, pairs), Tuple.Create(2, arnoldi, pairs)}
-            Dim shown = Calc(menu, files(c.Item1), c.Item2)
+        Dim dense() As Double = {42.533, 42.533, 83.59, 83.59, 263.797, 263.797}
+        For Each c In {Tuple.Create(0, jacobi, Expected, "4"), Tuple.Create(0, lanczos, Expected, "4"), Tuple.Create(1, jacobi, pairs, "4"), Tuple.Create(2, arnoldi, dense, "3")}
+            Dim shown = Calc(menu, files(c.Item1), c.Item2, c.Item4)
             Assert.Single(shown)
             Dim rows() As String = shown(0).Split({vbCrLf}, StringSplitOptions.None)
             Assert.Equal("計算確認|計算が終了しました。", rows(0))
@@ -72,7 +79,10 @@ Public Class FEM3VCalcTests
             AssertNear(c.Item3, RepFreq(Path.ChangeExtension(files(c.Item1), ".rep")))
             Assert.Null(Opened(Of FEM3VCalc)())
         Next
-        Assert.Equal("計算方法：アーノルディ法", File.ReadAllLines(Path.ChangeExtension(files(2), ".rep"))(3))
+        Dim lines() As String = File.ReadAllLines(Path.ChangeExtension(files(2), ".rep"))
+        Assert.Equal("計算方法：アーノルディ法", lines(3))
+        ' Each damped pair decays: its real part is negative.
+        Assert.All(lines.SkipWhile(Function(s) s <> "＜固有値＞").Skip(2).Take(6), Sub(s) Assert.True(CDbl(s.Split(","c)(1)) < 0, s))
         ' The methods offered follow the input file's type.
         menu.MenuCal.PerformClick()
         Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()

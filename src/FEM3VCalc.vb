@@ -50,7 +50,10 @@ Public Class FEM3VCalc
     ''' is therefore applied (RateExe 0), with RateEps 1E-14, Kmax 1000 and order 34, the values
     ''' that gave the dense eigenvalues on cantilevers damped at one node, everywhere or by a
     ''' damper. The balancing (KindBalance, KaddBalance) draws on Rnd and its results vary from
-    ''' run to run, so it stays off.
+    ''' run to run, so it stays off, but for the largest first (KindOrder 1): that matrix is not
+    ''' inverted and holds entries of 1 beside entries of 1E10, which only the initial balancing
+    ''' brings within reach of the QR. Order 48 then gave the dense eigenvalues to 1E-5 whatever
+    ''' the Rnd state; 34 left the fourth pair up to 3E-3 off.
     ''' </summary>
     Friend Shared Sub AutoSet()
         KindAuto = 1
@@ -60,6 +63,10 @@ Public Class FEM3VCalc
         If KindCalc = 3 Then
             Kmax = 1000 : RateEps = 1.0E-14 : RateExe = 0
             NumLmax = Math.Min(Math.Max(34, 4 * Mset), Norder)
+            If KindOrder > 0 Then
+                KindBalance = 1
+                NumLmax = Math.Min(Math.Max(48, 4 * Mset), Norder)
+            End If
         End If
     End Sub
 
@@ -74,7 +81,7 @@ Public Class FEM3VCalc
     End Function
 
     ''' <summary>
-    ''' Shows the automatic values for the current Norder, method and number of eigenvalues; the
+    ''' Shows the automatic values for the current Norder, method, order and number of eigenvalues; the
     ''' boxes are read only while 自動設定 is chosen.
     ''' </summary>
     Private Sub ParamShow()
@@ -83,6 +90,7 @@ Public Class FEM3VCalc
         Next
         If RadioButton6.Checked = False Then Exit Sub
         KindCalc = KindCalcOf()
+        If RadioButton4.Checked Then KindOrder = -1 Else KindOrder = 1
         Mset = Val(TextBox3.Text)
         AutoSet()
         TextBox4.Text = NBalance : TextBox5.Text = KindBalance : TextBox6.Text = Kmax
@@ -203,7 +211,7 @@ Public Class FEM3VCalc
         ParamShow()
     End Sub
 
-    Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged, RadioButton6.CheckedChanged, RadioButton3.CheckedChanged
+    Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged, RadioButton6.CheckedChanged, RadioButton3.CheckedChanged, RadioButton4.CheckedChanged
         ParamShow()
     End Sub
 

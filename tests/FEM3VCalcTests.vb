@@ -70,7 +70,13 @@ Public Class FEM3VCalcTests
         Dim lanczos As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton2
         Dim arnoldi As Func(Of FEM3VCalc, RadioButton) = Function(c) c.RadioButton3
         Dim dense() As Double = {42.533, 42.533, 83.59, 83.59, 263.797, 263.797}
-        For Each c In {Tuple.Create(0, jacobi, Expected, "4"), Tuple.Create(0, lanczos, Expected, "4"), Tuple.Create(1, jacobi, pairs, "4"), Tuple.Create(2, arnoldi, dense, "3")}
+        ' 大きい順: the top pairs of the same matrix, not inverted (127432.3, 115183.1, 95216.94 Hz).
+        Dim largest As Func(Of FEM3VCalc, RadioButton) = Function(c)
+                                                             c.RadioButton5.Checked = True
+                                                             Return c.RadioButton3
+                                                         End Function
+        Dim top() As Double = {127432.3, 127432.3, 115183.1, 115183.1, 95216.94, 95216.94}
+        For Each c In {Tuple.Create(0, jacobi, Expected, "4"), Tuple.Create(0, lanczos, Expected, "4"), Tuple.Create(1, jacobi, pairs, "4"), Tuple.Create(2, largest, top, "3"), Tuple.Create(2, arnoldi, dense, "3")}
             Dim shown = Calc(menu, files(c.Item1), c.Item2, c.Item4)
             Assert.Single(shown)
             Dim rows() As String = shown(0).Split({vbCrLf}, StringSplitOptions.None)
@@ -88,6 +94,9 @@ Public Class FEM3VCalcTests
         Dim form As FEM3VCalc = Opened(Of FEM3VCalc)()
         Assert.Equal(files(2), form.TextBox1.Text)
         Assert.False(form.RadioButton1.Enabled Or form.RadioButton2.Enabled)
+        ' The automatic values shown follow the order: 大きい順 balances first, with order 48.
+        form.RadioButton5.Checked = True
+        Assert.Equal({"1", "48"}, {form.TextBox5.Text, form.TextBox9.Text})
         form.TextBox1.Text = files(1)
         Assert.True(form.RadioButton1.Checked And form.RadioButton2.Enabled)
         Assert.False(form.RadioButton3.Enabled)

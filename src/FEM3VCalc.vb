@@ -43,7 +43,8 @@ Public Class FEM3VCalc
 
     ''' <summary>
     ''' Automatic parameters (KindAuto 1) for KindCalc, seen to converge with each method on the
-    ''' cantilever. The small matrix order NumLmax is 30, or 4 x Mset when larger, at most Norder.
+    ''' cantilever. The small matrix order NumLmax is 30 (34 and 48 for Arnoldi below), or 4 x Mset
+    ''' when larger, at most Norder.
     ''' Arnoldi: FEM3VCal3's double QR forms B = A^2 - s*A + p*I explicitly, so where B is nearly
     ''' singular Q*A*Q^T leaves entries below the sub-diagonal that the deflation never looks at,
     ''' and a block that does not converge in Kmax steps is taken as it is. Every Givens rotation
@@ -57,17 +58,14 @@ Public Class FEM3VCalc
     ''' </summary>
     Friend Shared Sub AutoSet()
         KindAuto = 1
+        Dim order As Integer = 30
         NBalance = 10 : KindBalance = 0 : Kmax = 100000
         RateEps = 0.0000000001 : RateExe = 1 : KaddBalance = 0 : EpsT = 0.000001
-        NumLmax = Math.Min(Math.Max(30, 4 * Mset), Norder)
         If KindCalc = 3 Then
-            Kmax = 1000 : RateEps = 1.0E-14 : RateExe = 0
-            NumLmax = Math.Min(Math.Max(34, 4 * Mset), Norder)
-            If KindOrder > 0 Then
-                KindBalance = 1
-                NumLmax = Math.Min(Math.Max(48, 4 * Mset), Norder)
-            End If
+            Kmax = 1000 : RateEps = 1.0E-14 : RateExe = 0 : order = 34
+            If KindOrder > 0 Then KindBalance = 1 : order = 48
         End If
+        NumLmax = Math.Min(Math.Max(order, 4 * Mset), Norder)
     End Sub
 
     ''' <summary>
@@ -81,8 +79,8 @@ Public Class FEM3VCalc
     End Function
 
     ''' <summary>
-    ''' Shows the automatic values for the current Norder, method, order and number of eigenvalues; the
-    ''' boxes are read only while 自動設定 is chosen.
+    ''' Shows the automatic values for the current Norder, method, order and number of eigenvalues;
+    ''' the boxes are read only while 自動設定 is chosen.
     ''' </summary>
     Private Sub ParamShow()
         For Each t As TextBox In New TextBox() {TextBox4, TextBox5, TextBox6, TextBox7, TextBox8, TextBox9, TextBox10, TextBox11}
@@ -90,7 +88,7 @@ Public Class FEM3VCalc
         Next
         If RadioButton6.Checked = False Then Exit Sub
         KindCalc = KindCalcOf()
-        If RadioButton4.Checked Then KindOrder = -1 Else KindOrder = 1
+        KindOrder = KindOrderOf()
         Mset = Val(TextBox3.Text)
         AutoSet()
         TextBox4.Text = NBalance : TextBox5.Text = KindBalance : TextBox6.Text = Kmax
@@ -102,6 +100,11 @@ Public Class FEM3VCalc
         If RadioButton1.Checked Then Return 0
         If RadioButton2.Checked Then Return 1
         Return 3
+    End Function
+
+    Private Function KindOrderOf() As Integer
+        If RadioButton4.Checked Then Return -1
+        Return 1
     End Function
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
@@ -124,11 +127,7 @@ Public Class FEM3VCalc
             End If
         Next
         KindCalc = KindCalcOf()
-        If RadioButton4.Checked Then
-            KindOrder = -1
-        Else
-            KindOrder = 1
-        End If
+        KindOrder = KindOrderOf()
         Mset = TextBox3.Text
         If RadioButton6.Checked Then
             AutoSet()

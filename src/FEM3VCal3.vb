@@ -1459,7 +1459,7 @@ Lp30:
                                 Cmatb(JJ2) = Cmatb(JJ2) + BB3 * IC5(J12)
                             End If
                         Next J12
-                        For J12 = J11 To 3
+                        For J12 = 1 To 3
                             J2 = IC3(J12)
                             If J2 > 0 Then
                                 BB2 = BB3 * IC5(J12)
@@ -2501,7 +2501,9 @@ Lp30:
 
             ' Set the first two rows of the matrix for verification.
 
-            For J = I To I + Mband - 1
+            K = I + Mband - 1
+            If K > Norder Then K = Norder
+            For J = I To K
                 I2 = Idiag(J) - (J - I)
                 If I2 > Idiag(J - 1) Then
                     Amatrix(I, J) = (alp * Cmatb(I2)) + RKmatb(I2)
@@ -3677,8 +3679,9 @@ Lp30:
 
                 NumL = lk - 1
                 If (NumL < Mset) Then
-                    Mset = Mset
+                    Mset = NumL
                 End If
+                If (NumMax > NumL) Then NumMax = NumL
                 Exit For
 
 
@@ -4050,7 +4053,7 @@ Lp30:
         Dim I, Ki As Integer
         Dim A, B, X As Double
 
-        If KindEigen = 0 Then
+        If KindEigen < 2 Then
             Ki = Mset
         Else
             Ki = 2 * Mset
@@ -4412,7 +4415,7 @@ Lp30:
                             RKmatb(JJ) = RKmatb(JJ) - Cosa(J) * IC3(J)
                             If J < 3 Then
                                 For J1 = J + 1 To 3
-                                    J2 = JP + J1 - 1
+                                    J2 = JP + J1 - J
                                     Iq = Lcomp(J2)
                                     If Iq > 0 Then
                                         JJ = Idiag(Iq) - Iq + ip
@@ -4595,9 +4598,12 @@ Lp30:
         '      "NumMax" : 固有値の探索対象の最大数
 
         NumMax = 2 * MaxIter
-        ' NumMax is twice the wanted count, capped at the reduced order for Lanczos and Arnoldi.
+        ' NumMax is twice the wanted count, capped at the reduced order for Lanczos and Arnoldi
+        ' and at the matrix order for Jacobi.
         If (KindCalc = 1 Or KindCalc = 3) Then
             If (NumMax > NumL) Then NumMax = NumL
+        ElseIf (NumMax > I) Then
+            NumMax = I
         End If
 
         ReDim Efreq(MaxIter)

@@ -359,7 +359,9 @@ Public Class FEM3VCal3a
 
         txt = "残り " & tima
         gr.Clear(Color.White)
-        gr.DrawString(txt, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+        Dim fn As Font = New Font("ＭＳ ゴシック", 9)
+        gr.DrawString(txt, fn, Brushes.Black, 1, 1)
+        fn.Dispose()
         gr.Dispose()
 
     End Sub
@@ -380,11 +382,13 @@ Public Class FEM3VCal3a
 
         Dim ihr, imn As Single
 
+        ' Seconds are rounded up before the split, so they carry into the minutes. For example,
+        ' 3725.4 s gives 1h 2min 6s, and 59.6 s gives 0h 1min 0s.
+        rsec = -Int(-rsec)
         ihr = Int(rsec / 3600)
         rsec = rsec - ihr * 3600
         imn = Int(rsec / 60)
-        ' Seconds are rounded up by adding 1 before CInt. For example, 3725.4 s gives 1h 2min 6s.
-        rsec = CInt(rsec + 1 - imn * 60)
+        rsec = rsec - imn * 60
         tima = Str(ihr) & "h" & Str(imn) & "min" & Str(rsec) & "s"
 
     End Sub
@@ -490,6 +494,9 @@ Public Class FEM3VCal3a
         Next
 
         gr.Clear(Color.White)
+        gr.Dispose()
+        fn.Dispose()
+        br.Dispose()
 
         indigit = 1
         Call TimCal(indigit, tim2)

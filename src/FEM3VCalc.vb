@@ -69,11 +69,11 @@ Public Class FEM3VCalc
     End Sub
 
     ''' <summary>
-    ''' The largest Mset the method can give: Jacobi needs 2 x Mset &lt;= Norder (EigenSet reads 2 x
-    ''' Mset diagonal entries), Lanczos and Arnoldi 2 x Mset &lt;= NumLmax &lt;= Norder.
+    ''' The largest Mset the method can give: Jacobi Norder, Lanczos and Arnoldi 2 x Mset &lt;= NumLmax
+    ''' &lt;= Norder.
     ''' </summary>
     Friend Shared Function MsetMax() As Integer
-        If KindCalc = 0 Then Return Norder \ 2
+        If KindCalc = 0 Then Return Norder
         If NumLmax > Norder Then Return 0
         Return NumLmax \ 2
     End Function
@@ -138,9 +138,9 @@ Public Class FEM3VCalc
             KaddBalance = TextBox10.Text : EpsT = TextBox11.Text
         End If
         If Mset < 1 Or Mset > MsetMax() Then
-            str = "固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数、2 × 固有値の数 ≦ "
-            If KindCalc > 0 Then str = str & "小行列の最大次数 ≦ "
-            MsgBox(str & "行列の次数 " & Norder & "）", MsgBoxStyle.OkOnly, "入力エラー")
+            str = "固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数"
+            If KindCalc > 0 Then str = str & "、2 × 固有値の数 ≦ 小行列の最大次数"
+            MsgBox(str & " ≦ 行列の次数 " & Norder & "）", MsgBoxStyle.OkOnly, "入力エラー")
             Exit Sub
         End If
         '中間ファイル

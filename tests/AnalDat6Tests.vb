@@ -2,12 +2,12 @@ Imports System.IO
 
 Public Class AnalDat6Tests
     ''' <summary>
-    ''' Reads beam.dat in a new folder through the menu and computes its mass matrix with FEM3VCal3a,
-    ''' answering its save offer with answer.
+    ''' Reads beam.dat (or the structure of lines) in a new folder through the menu and computes its
+    ''' mass matrix with FEM3VCal3a, answering its save offer with answer.
     ''' </summary>
-    Friend Shared Function LoadBeamAndMass(ByVal menu As FEM3VMenu, ByVal answer As DialogResult) As String
+    Friend Shared Function LoadBeamAndMass(ByVal menu As FEM3VMenu, ByVal answer As DialogResult, Optional ByVal lines As IEnumerable(Of String) = Nothing) As String
         Dim beam As String = Path.Combine(NewDir(), "beam.dat")
-        File.Copy(DataFile("beam.dat"), beam)
+        File.WriteAllLines(beam, If(lines, File.ReadAllLines(DataFile("beam.dat"))))
         menu.MenuFileA0.PerformClick()
         Opened(Of FEM3VDat6a)().TextBox1.Text = beam
         Run(Sub() Opened(Of FEM3VDat6a)().Button1.PerformClick())

@@ -104,6 +104,53 @@ Public Class FEM3VCalcTests
         form.Close()
     End Sub
 
+    ''' <summary>
+    ''' The analysis file an.dat beside the structure of lines (density 7850): MK, or MCK with a
+    ''' damper of 1000 between nodes n1 and n2 (0: toward the point (1, 0, 1)), no other damping.
+    ''' </summary>
+    Private Shared Function Analysis(ByVal menu As FEM3VMenu, ByVal lines As IEnumerable(Of String), ByVal n1 As Integer, ByVal n2 As Integer) As String
+        Dim f As String = Path.Combine(Path.GetDirectoryName(AnalDat6Tests.LoadBeamAndMass(menu, DialogResult.No, lines)), "an.dat")
+        KindVEqua = If(n1 > 0, 1, 0) : KindDamp = 0 : CoeffM = 0 : CoeffK = 0 : Ndamp = KindVEqua
+        ReDim KPdamp(1, 2), DataDamp(1, 4)
+        KPdamp(1, 1) = n1 : KPdamp(1, 2) = n2 : DataDamp(1, 1) = 1 : DataDamp(1, 3) = 1 : DataDamp(1, 4) = 1000
+        Run(Sub() DfileOutU(f))
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub SpringOrDamperAcrossTheTipSectionLeavesTheBendingModes()
+        ' Nodes 9 (1, 0, 0) and 47 (1, 0.05, 0.05) lie in the tip section, which the bending modes
+        ' move without stretching what joins the two.
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim lines As List(Of String) = File.ReadAllLines(DataFile("beam.dat")).Select(Function(s) If(s = "ばね数,0", "ばね数,1", s)).ToList()
+        lines.AddRange({"＜ばねデータ＞", "No.、節点番号1、節点番号2、ばね定数、初期値", "1,9,47,1E9,0,0,0,0,0"})
+        Dim f As String = Analysis(menu, lines, 0, 0)
+        Assert.Single(Calc(menu, f, Function(c) c.RadioButton1, "4"))
+        AssertNear(Expected, RepFreq(Path.ChangeExtension(f, ".rep")))
+        ' The damper leaves these modes undamped: real parts near 0.
+        f = Analysis(menu, Nothing, 9, 47)
+        Assert.Single(Calc(menu, f, Function(c) c.RadioButton3, "3"))
+        Dim rows() As String = File.ReadAllLines(Path.ChangeExtension(f, ".rep")).SkipWhile(Function(s) s <> "＜固有値＞").Skip(2).Take(6).ToArray()
+        AssertNear(Expected.Take(3).SelectMany(Function(v) {v, v}).ToArray(), rows.Select(Function(s) CDbl(s.Split(","c).Last())).ToArray())
+        Assert.All(rows, Sub(s) Assert.InRange(CDbl(s.Split(","c)(1)), -0.001, 0.001))
+    End Sub
+
+    <Fact>
+    Public Sub JacobiGivesEveryEigenvalueAndArnoldiRunsOnOneElement()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim f As String = MakeFiles(menu)(0)
+        Dim shown = Calc(menu, f, Function(c) c.RadioButton1, "144")
+        Assert.Equal(12, shown(0).Split({vbCrLf}, StringSplitOptions.None).Length)
+        Dim freq() As Double = RepFreq(Path.ChangeExtension(f, ".rep"))
+        Assert.Equal(144, freq.Length)
+        AssertNear(Expected, freq.Take(4).ToArray())
+        ' One element: its band is the whole matrix. A damper at the tip node 3 toward (1, 0, 1)
+        ' damps the first pair.
+        f = Analysis(menu, File.ReadAllLines(DataFile("beam1.dat")), 3, 0)
+        Assert.Single(Calc(menu, f, Function(c) c.RadioButton3, "2"))
+        AssertNear({38.26, 38.26, 76.61, 76.61}, RepFreq(Path.ChangeExtension(f, ".rep")))
+    End Sub
+
     <Fact>
     Public Sub IntermediateFileRoundTripGivesTheSameEigenvaluesWithUserParameters()
         Dim menu As FEM3VMenu = StartMenu()
@@ -149,7 +196,7 @@ Public Class FEM3VCalcTests
         ' input file, number of eigenvalues, method (1 Jacobi, 2 Lanczos), NumLmax, intermediate file (8 none, 10 read)
         Dim cases = {Tuple.Create("", "4", 1, "20", 8), Tuple.Create(f & "x", "4", 1, "20", 8), Tuple.Create(beam, "4", 1, "20", 8),
                      Tuple.Create(nostruct, "4", 1, "20", 8), Tuple.Create(f, "x", 1, "20", 8), Tuple.Create(f, "0", 1, "20", 8),
-                     Tuple.Create(f, "73", 1, "20", 8), Tuple.Create(f, "11", 2, "20", 8), Tuple.Create(f, "4", 2, "145", 8), Tuple.Create(f, "4", 1, "20", 10)}
+                     Tuple.Create(f, "145", 1, "20", 8), Tuple.Create(f, "11", 2, "20", 8), Tuple.Create(f, "4", 2, "145", 8), Tuple.Create(f, "4", 1, "20", 10)}
         Dim shown As New List(Of String)
         For Each c In cases
             shown.AddRange(Run(Sub()
@@ -162,12 +209,12 @@ Public Class FEM3VCalcTests
                                    form.Button1.PerformClick()
                                End Sub))
         Next
-        Dim range As String = "入力エラー|固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数、2 × 固有値の数 ≦ "
+        Dim range As String = "入力エラー|固有値の数が範囲外です！" & Cr & "（1 ≦ 固有値の数"
         Assert.Equal({"ファイルエラー|ファイル名が指定されていません！", "ファイルエラー|入力データファイルを読み込めません！",
                       "データエラー|データファイルが違います！", "データエラー|データファイルが違います！", "ファイルエラー|入力データファイルを読み込めません！",
                       "ファイルエラー|構造データファイルを読み込めません！", "入力エラー|数値でない入力があります！",
-                      range & "行列の次数 144）", range & "行列の次数 144）", range & "小行列の最大次数 ≦ 行列の次数 144）",
-                      range & "小行列の最大次数 ≦ 行列の次数 144）", "ファイルエラー|中間ファイルが出力されていません！"}, shown)
+                      range & " ≦ 行列の次数 144）", range & " ≦ 行列の次数 144）", range & "、2 × 固有値の数 ≦ 小行列の最大次数 ≦ 行列の次数 144）",
+                      range & "、2 × 固有値の数 ≦ 小行列の最大次数 ≦ 行列の次数 144）", "ファイルエラー|中間ファイルが出力されていません！"}, shown)
         Assert.Same(form, Opened(Of FEM3VCalc)())
         Assert.False(File.Exists(Path.ChangeExtension(f, ".rep")))
         form.Close()

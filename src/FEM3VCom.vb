@@ -111,6 +111,9 @@ Public Xmouse(2), Ymouse(2) As Single
 
 Public Sub AdjustRatio(ByRef ratio As Single)
     Dim ax As Single, bx As Single, cx As Single, vx As Single, mx As Integer
+    ' A ratio of 0 or one that is not finite (no displacement, or no extent) has no digits to
+    ' adjust, and the loops below would not end; the factor is then 1.
+    If Not (ratio > 0 And ratio < Single.MaxValue) Then ratio = 1 : Exit Sub
     '   桁数、１.０－１０調整
     cx = (0.05 / ratio)
     If cx < 1 Then
@@ -1218,6 +1221,7 @@ Public Sub DrawNodeVar(ByRef gr As System.Drawing.Graphics, ByVal aa As String, 
     gr.DrawString(aa, fon, System.Drawing.Brushes.White, ax, ay)
     '
     gr.DrawString(aa, fon, System.Drawing.Brushes.Purple, xb, yb)
+    fon.Dispose()
 End Sub
 
 ''' <summary>
@@ -1979,6 +1983,7 @@ Public Sub PaintExe(ByRef gr As System.Drawing.Graphics, ByVal ncount As Integer
         PArr(i - 1).Y = Ydraw(i)
     Next i
     gr.FillPolygon(hb, PArr)
+    hb1.Dispose()
     If kind <= 0 Then Exit Sub
     gr.DrawPolygon(System.Drawing.Pens.Black, PArr)
 End Sub

@@ -41,9 +41,10 @@ Public Class FEM3VPos5
         ' DispCalc.
         KindComp = 0
         Dim buf As String
+        Dim readfile As System.IO.StreamReader = Nothing
         Try
             Dim k As Integer
-            Dim readfile As New System.IO.StreamReader(fxx)
+            readfile = New System.IO.StreamReader(fxx)
 
 
             If kset = 0 Then
@@ -149,6 +150,7 @@ Public Class FEM3VPos5
             End If
             readfile.Close()
         Catch
+            If readfile IsNot Nothing Then readfile.Close()
             ik = -1
             buf = "計算結果ファイルのデータが不適合です！"
             MsgBox(buf, , "データエラー")
@@ -296,12 +298,12 @@ Public Class FEM3VPos5
 
     Private Sub ResDataU()
         Dim buf As String
-        Dim k, chk As Integer
+        Dim k As Integer
         Dim readfile As New System.IO.StreamReader(Fy)
 
         Do
             buf = readfile.ReadLine()
-        Loop Until buf = "＜固有値＞"
+        Loop Until buf = "＜固有値＞" Or buf Is Nothing
         buf = readfile.ReadLine()
         ' The column header line is stored first, then Msall eigenvalue rows.
         Res = buf
@@ -310,7 +312,7 @@ Public Class FEM3VPos5
             buf = readfile.ReadLine()
             Res = Res & Cr & buf
         Next k
-        FileClose(chk)
+        readfile.Close()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click

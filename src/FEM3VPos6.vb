@@ -465,7 +465,7 @@ Public Class FEM3VPos6
         Call SurfaceDraw2(gr, FEM3VCom.KE1, FEM3VCom.KE2, 1)
         If FEM3VCom.KmousePoint > 0 Then Call MousePointDisp(gr)
 		' Rotations, backward steps and node lookups are not saved to history.
-		If KindRot = 0 And Kbackward = 0 And FEM3VCom.KmousePoint = 0 Then
+		If KindRot = 0 And Kbackward = 0 Then
 			' History holds slots 0 to 8. Past 8, every slot moves down one and the oldest, slot
 			' 0, is dropped.
 			If Nstore > 8 Then
@@ -590,6 +590,7 @@ Public Class FEM3VPos6
         s3 = "δY " & Str(x(2)) & vbCrLf
         s4 = "δZ " & Str(x(3))
         FEM3VCom.DrawNodeVar(gr, s1 & s2 & s3 & s4, xs, ys)
+        pen.Dispose()
 
 	End Sub
 	Private Sub ParamDisp()
@@ -713,6 +714,7 @@ Public Class FEM3VPos6
 		If InitFlag > 0 Then
             Pbuf(1) = FEM3VCom.DistFactor
             Pbuf(2) = FEM3VCom.HFactor
+            Kpara = FEM3VCom.KdispMat
 		End If
         FEM3VCom.DistFactor = Val(TextBox1.Text)
         FEM3VCom.HFactor = Val(TextBox2.Text)
@@ -844,6 +846,7 @@ Public Class FEM3VPos6
             Case Windows.Forms.MouseButtons.Middle
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xm0 = e.X : Ym0 = e.Y
+                    Xm1 = Xm0 : Ym1 = Ym0
                 End If
             Case Windows.Forms.MouseButtons.Right
                 ' Node lookup runs only while hidden-surface processing is on.
@@ -855,7 +858,11 @@ Public Class FEM3VPos6
                     FEM3VCom.MouseCalcS(p1, xs, p2, ys)
                     FEM3VCom.MousePointSearch(kp, xs, ys, Xscreen2, Yscreen2)
                     FEM3VCom.KmousePoint = kp
+                    ' The lookup itself is not saved to history; later draws that add an entry
+                    ' save it while the value is shown.
+                    Kbackward = -1
                     Call ReDrawExe()
+                    Kbackward = 0
                 End If
         End Select
 
@@ -889,22 +896,13 @@ Public Class FEM3VPos6
                             KmouseDrag = 1
                         End If
                         Xmb = e.X : Ymb = e.Y
+                        ' Xmouse(1) stays the point where the drag began; the corners are ordered
+                        ' on release.
                         FEM3VCom.Xmouse(2) = Xmb : FEM3VCom.Ymouse(2) = Ymb
-                        ' Keeps Xmouse(1) ≤ Xmouse(2) and Ymouse(1) ≤ Ymouse(2), which the zoom
-                        ' code relies on.
-                        If FEM3VCom.Xmouse(1) > FEM3VCom.Xmouse(2) Then
-                            mx0 = FEM3VCom.Xmouse(1)
-                            FEM3VCom.Xmouse(1) = FEM3VCom.Xmouse(2)
-                            FEM3VCom.Xmouse(2) = mx0
-                        End If
-                        If FEM3VCom.Ymouse(1) > FEM3VCom.Ymouse(2) Then
-                            mx0 = FEM3VCom.Ymouse(1)
-                            FEM3VCom.Ymouse(1) = FEM3VCom.Ymouse(2)
-                            FEM3VCom.Ymouse(2) = mx0
-                        End If
-                        XYfocus.X = FEM3VCom.Xmouse(1) : XYfocus.Y = FEM3VCom.Ymouse(1)
-                        XYfocus.Width = FEM3VCom.Xmouse(2) - FEM3VCom.Xmouse(1)
-                        XYfocus.Height = FEM3VCom.Ymouse(2) - FEM3VCom.Ymouse(1)
+                        XYfocus.X = Math.Min(FEM3VCom.Xmouse(1), FEM3VCom.Xmouse(2))
+                        XYfocus.Y = Math.Min(FEM3VCom.Ymouse(1), FEM3VCom.Ymouse(2))
+                        XYfocus.Width = Math.Abs(FEM3VCom.Xmouse(2) - FEM3VCom.Xmouse(1))
+                        XYfocus.Height = Math.Abs(FEM3VCom.Ymouse(2) - FEM3VCom.Ymouse(1))
                         Call DrawFocusRect2()
                         KmouseDrag = 2
                     End If
@@ -1004,8 +1002,11 @@ Public Class FEM3VPos6
                 k0 = 0
                 KindRot = 0
                 Call FEM3VCom.DrawFocusRect(grs)
-                xmin = FEM3VCom.Xmouse(1) : ymin = FEM3VCom.Ymouse(1)
-                xmax = FEM3VCom.Xmouse(2) : ymax = FEM3VCom.Ymouse(2)
+                ' The zoom code needs Xmouse(1) ≤ Xmouse(2) and Ymouse(1) ≤ Ymouse(2).
+                xmin = Math.Min(FEM3VCom.Xmouse(1), FEM3VCom.Xmouse(2))
+                ymin = Math.Min(FEM3VCom.Ymouse(1), FEM3VCom.Ymouse(2))
+                xmax = Math.Max(FEM3VCom.Xmouse(1), FEM3VCom.Xmouse(2))
+                ymax = Math.Max(FEM3VCom.Ymouse(1), FEM3VCom.Ymouse(2))
                 k = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
                 If k = MsgBoxResult.Yes Then
                     ' Selection corners go from window pixels back to bitmap pixels through the
@@ -1098,6 +1099,7 @@ Public Class FEM3VPos6
         gr.DrawString(s1, ff2, bsh, 20, 100)
         ' The unzoomed bitmap is printed at a fixed 600×450, whatever the on-screen size or zoom.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
+        ff.Dispose() : ff2.Dispose() : bsh.Dispose()
 
 	End Sub
 

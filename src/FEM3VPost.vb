@@ -43,9 +43,15 @@ Public Class FEM3VPost
         Dim EigenVal(Mall, 4) As Single  '固有値
         Dim FreqV(Mall) As Single  '固有振動数
         '
+        ' A file without the eigenvalue header, such as an analysis file, gives a message at its end.
         Do
             Str1 = sr.ReadLine
-        Loop While Str1 <> "＜固有値＞"
+        Loop While Str1 <> "＜固有値＞" And Str1 IsNot Nothing
+        If Str1 Is Nothing Then
+            sr.Close()
+            MsgBox("計算結果ファイルのデータが不適合です！", MsgBoxStyle.OkOnly, "データエラー")
+            Exit Sub
+        End If
         Str1 = sr.ReadLine '各列のタイトルを読み捨て
         '
         '固有値（実数と虚数と大きさと固有振動数と検証誤差比）を読み込み

@@ -93,6 +93,46 @@ Public Class FEM3VPostTests
         Assert.Equal({"解析結果の主要値表示|Cantilever test beam", "No.、  固有値、  固有振動数、  検証誤差比"}, rows.Take(2))
         Assert.InRange(CDbl(rows(2).Split(","c)(2)), 41.2, 43.8)
         Assert.StartsWith("Cantilever test beam" & Cr & "No.", Clipboard.GetText())
+        ' The analysis file chosen as the result file has no eigenvalue table.
+        Assert.Equal({"データエラー|計算結果ファイルのデータが不適合です！"}, Post(menu.MenuPostKD, mk, mk))
+        menu.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Raises a mouse event of the drawing's picture box as the mouse does.
+    ''' </summary>
+    Private Shared Sub Mouse(ByVal pos6 As FEM3VPos6, ByVal name As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        GetType(Control).GetMethod("On" & name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pos6.PictureBox1, {New MouseEventArgs(button, 1, x, y, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub MouseZoomPanAndNodeValueKeepTheDrawing()
+        Dim menu As FEM3VMenu = StartMenu()
+        Dim pos6 As FEM3VPos6 = E3DPlaneCutTests.OpenDrawing(menu)
+        Dim w As Integer = pos6.PictureBox1.Width, h As Integer = pos6.PictureBox1.Height
+        ' A zoom box dragged up and left from the lower right corner keeps that corner.
+        Mouse(pos6, "MouseDown", MouseButtons.Left, w - 5, h - 5)
+        Mouse(pos6, "MouseMove", MouseButtons.Left, w \ 2, h \ 2)
+        Mouse(pos6, "MouseMove", MouseButtons.Left, 5, 5)
+        Assert.Equal({"画像の拡大|選択領域を拡大しますか？"}, Run(Sub() Mouse(pos6, "MouseUp", MouseButtons.Left, 5, 5), DialogResult.Yes))
+        Assert.Equal({1, 1, 1, 1}, KdrawElem.Skip(1))
+        ' A middle click after a pan of -50 leaves the pan as it is.
+        Dim xmove As Reflection.FieldInfo = GetType(FEM3VPos6).GetField("Xmove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Mouse(pos6, "MouseDown", MouseButtons.Middle, 300, 300)
+        Mouse(pos6, "MouseMove", MouseButtons.Middle, 250, 300)
+        Mouse(pos6, "MouseUp", MouseButtons.Middle, 250, 300)
+        Mouse(pos6, "MouseDown", MouseButtons.Middle, 400, 200)
+        Mouse(pos6, "MouseUp", MouseButtons.Middle, 400, 200)
+        Assert.Equal(-50.0F, xmove.GetValue(pos6))
+        ' With a node value shown, nine redraws and 前の描画 go back to the whole beam.
+        Mouse(pos6, "MouseDown", MouseButtons.Right, w \ 2, h \ 2)
+        Assert.True(KmousePoint > 0)
+        For i As Integer = 1 To 9
+            pos6.Button4.PerformClick()
+        Next
+        pos6.Button6.PerformClick()
+        Assert.Equal({1, 4}, {KE1, KE2})
+        Assert.Equal({1, 1, 1, 1}, KdrawElem.Skip(1))
         menu.Close()
     End Sub
 End Class

@@ -130,8 +130,8 @@ Public Class FEM3VCalcTests
         ' The damper leaves these modes undamped: real parts near 0.
         f = Analysis(menu, Nothing, 9, 47)
         Assert.Single(Calc(menu, f, Function(c) c.RadioButton3, "3"))
-        Dim rows() As String = File.ReadAllLines(Path.ChangeExtension(f, ".rep")).SkipWhile(Function(s) s <> "＜固有値＞").Skip(2).Take(6).ToArray()
-        AssertNear(Expected.Take(3).SelectMany(Function(v) {v, v}).ToArray(), rows.Select(Function(s) CDbl(s.Split(","c).Last())).ToArray())
+        AssertNear(Expected.Take(3).SelectMany(Function(v) {v, v}).ToArray(), RepFreq(Path.ChangeExtension(f, ".rep")))
+        Dim rows = File.ReadAllLines(Path.ChangeExtension(f, ".rep")).SkipWhile(Function(s) s <> "＜固有値＞").Skip(2).Take(6)
         Assert.All(rows, Sub(s) Assert.InRange(CDbl(s.Split(","c)(1)), -0.001, 0.001))
     End Sub
 

@@ -1787,7 +1787,7 @@ Lp30:
                 If A1 > 0.0# Then
                     ' Frequency = sqrt(lambda)/(2*pi), so lambda = 3947.84 gives 10. Eigenvalues
                     ' at or below 0 report 0.
-                    A2 = Math.Sqrt(A1) / 6.283185F
+                    A2 = Math.Sqrt(A1) / Dpai
                 Else
                     A2 = 0.0#
                 End If
@@ -1814,7 +1814,7 @@ Lp30:
                     End If
                     ' In the state form the frequency is |Im(lambda)|/(2*pi), so real eigenvalues
                     ' give 0.
-                    A4 = System.Math.Abs(A2) / 6.283185F
+                    A4 = System.Math.Abs(A2) / Dpai
                     Efreq(I) = A4
                     S2 = Str(I) + ","
                     S2 = S2 + Space(10 - Len(S2)) + Str(A1) + ","
@@ -1842,7 +1842,7 @@ Lp30:
                     Else
                         A4 = Math.Sqrt(A2 * A2 + A3 * A3)
                     End If
-                    A5 = System.Math.Abs(A3) / 6.283185F
+                    A5 = System.Math.Abs(A3) / Dpai
                     Efreq(I) = A5
                     ICS = (2 * I) - 2
                     ' Each pair is written as two lines, numbered 2I - 1 and 2I, with opposite
@@ -3850,7 +3850,7 @@ Lp30:
 
             Imem2 = (Int(Imem2 / 100000000.0F) + 1.0F) / 10.0F
             MsgBox("変数の数が大き過ぎるため、配列変数のメモリーが足りません！" +
-             Chr(13) + Chr(10) + "固有値計算で必要な空きメモリー容量は約" +
+             vbCrLf + "固有値計算で必要な空きメモリー容量は約" +
              Str(Imem2) + "ＧＢです。", , "メモリー不足")
             End
         End If

@@ -458,7 +458,7 @@ Private Sub CrosPoint(ByRef alphab As Single, ByRef beta As Single, _
 End Sub
 
 ''' <summary>
-''' ix returns 0 when nothing changed, otherwise the MsgBox result (6 = Yes, 7 = No). Yes clears
+''' ix returns 0 when nothing changed, otherwise the MsgBox result (vbYes or vbNo). Yes clears
 ''' KdataChange.
 ''' </summary>
 Public Sub DataStoreCheck(ByRef ix As Integer)
@@ -470,7 +470,7 @@ Public Sub DataStoreCheck(ByRef ix As Integer)
     aa = Fm + "ファイルが変更されていますが、保存なしでよいですか？"
     bb = "データ変更の警告"
     ix = MsgBox(aa, vbYesNo, bb)
-    If ix = 6 Then KdataChange = 0
+    If ix = vbYes Then KdataChange = 0
 End Sub
 
 ''' <summary>
@@ -2679,7 +2679,7 @@ Public Sub TmatrixCalA(ByVal xs As Single, ByVal ys As Single, ByVal zs As Singl
     '
     '   角度を弧度に変えて置く
     '
-    p = 3.14159274# / 180.0#
+    p = Math.PI / 180.0#
     c = xr * p : b = yr * p : a = zr * p
     '
     '   初期化
@@ -2739,7 +2739,7 @@ Public Sub TmatrixCalD(ByVal xr As Single, ByVal yr As Single, ByVal zr As Singl
     '
     '   回転角(xr,yr,zr)
     '
-    p = 3.14159274# / 180.0#
+    p = Math.PI / 180.0#
     c = xr * p : b = yr * p : a = zr * p
     '
     '   初期化
@@ -2801,7 +2801,7 @@ Public Sub TmatrixCalE(ByVal xr As Single, ByVal yr As Single, ByVal zr As Singl
     '
     '   角度を弧度に変えて置く
     '
-    p = 3.14159274# / 180.0#
+    p = Math.PI / 180.0#
     c = xr * p : b = yr * p : a = zr * p
     '
     '   初期化

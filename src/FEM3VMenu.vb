@@ -154,7 +154,7 @@ Public Class FEM3VMenu
         DirOpen = Application.StartupPath
         ' These defaults are set before OptFileIn, so values read from the option file can
         ' override them. KdataBackup starts at 1 (backup on).
-        Ndim = 3 : Mprop = 3 : Cr = Chr(13) & Chr(10) : KdataBackup = 1
+        Ndim = 3 : Mprop = 3 : Cr = vbCrLf : KdataBackup = 1
         OptFileIn()
         ' The check mark is set only after the options are read, so it reflects the stored
         ' setting. It is only ever set here, never cleared.
@@ -204,9 +204,9 @@ Public Class FEM3VMenu
 
     Private Sub MenuFile0_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFile0.Click
         Dim EndCode As Integer
-        ' When DataStoreCheck returns 7 the action is dropped and no form is opened. The same
+        ' When DataStoreCheck returns vbNo the action is dropped and no form is opened. The same
         ' guard precedes calculation, post-processing and exit.
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         InOut = 0
         Dim NmdForm As New AnalDat6
         NmdForm.Show()
@@ -227,7 +227,7 @@ Public Class FEM3VMenu
    
     Private Sub MenuCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCal.Click
         Dim EndCode As Integer
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         ' KindBatch 0 marks a single run, and the batch item sets 1 before opening FEM3VCalB.
         KindBatch = 0
         Dim CalculForm As New FEM3VCalc
@@ -236,7 +236,7 @@ Public Class FEM3VMenu
 
     Private Sub MenuDisp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuDisp.Click
         Dim EndCode As Integer
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         ' KindPost picks the FEM3VPost task to match the menu item: 1 mode drawing, 2
         ' intermediate-file deletion, 3 key results.
         KindPost = 1
@@ -245,7 +245,7 @@ Public Class FEM3VMenu
     End Sub
     Private Sub MenuMidFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuMidFile.Click
         Dim EndCode As Integer
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         KindPost = 2
         Dim PostProcesForm As New FEM3VPost
         PostProcesForm.Show()
@@ -253,7 +253,7 @@ Public Class FEM3VMenu
     End Sub
     Private Sub MenuPostKD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPostKD.Click
         Dim EndCode As Integer
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         KindPost = 3
         Dim PostProcesForm As New FEM3VPost
         PostProcesForm.Show()
@@ -265,7 +265,7 @@ Public Class FEM3VMenu
     ''' </summary>
     Private Sub MenuEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEnd.Click
         Dim EndCode As Integer
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         End
     End Sub
 
@@ -342,7 +342,7 @@ Public Class FEM3VMenu
 
     Private Sub MenuCalB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCalB.Click
         Dim EndCode As Integer
-        Call DataStoreCheck(EndCode) : If EndCode = 7 Then Exit Sub
+        Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         KindBatch = 1
         Dim CalBForm As New FEM3VCalB
         CalBForm.Show()

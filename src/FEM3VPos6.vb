@@ -978,7 +978,7 @@ Public Class FEM3VPos6
                             ' Eye elevation in degrees from eye height over eye distance; with
                             ' HFactor 2 and DistFactor 3, Eyeh = 2·Rlenmax and Rlenmodel =
                             ' 3·Rlenmax, so atan(2/3) ≈ 33.7°.
-                            FEM3VCom.EyeAngle = System.Math.Atan(FEM3VCom.Eyeh / FEM3VCom.Rlenmodel) * 180 / 3.141593F
+                            FEM3VCom.EyeAngle = System.Math.Atan(FEM3VCom.Eyeh / FEM3VCom.Rlenmodel) * 180 / FEM3VCom.Pai
                             ' The turn is tilted into the viewing direction: tilt by 90 − EyeAngle
                             ' about X, turn about Z, then tilt back, all folded into one matrix.
                             FEM3VCom.TmatrixCalE(90 - FEM3VCom.EyeAngle, 0, 0, FEM3VCom.TransMat)
@@ -1134,8 +1134,7 @@ Public Class FEM3VPos6
 
 	Private Sub FEM3VPos6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
 
-        ' Chr(27) is Escape.
-        If e.KeyChar = Chr(27) And FEM3VCom.KmousePoint > 0 Then
+        If e.KeyChar = ChrW(Keys.Escape) And FEM3VCom.KmousePoint > 0 Then
             FEM3VCom.KmousePoint = 0
             Call ReDrawExe()
         End If

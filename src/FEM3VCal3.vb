@@ -3844,7 +3844,7 @@ Lp30:
 
         ' The byte size of an nx1 x nx2 Double array plus 5 percent. 10000 x 10000 gives 8.4E+8,
         ' and the message then shows (Int(8.4) + 1)/10 = 0.9 GB.
-        Imem2 = CType(8.0# * nx1 * nx2 * 1.05, Single)
+        Imem2 = 8.0# * nx1 * nx2 * 1.05
 
         If Imem2 > iMem Then
 

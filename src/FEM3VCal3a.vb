@@ -331,12 +331,12 @@ Public Class FEM3VCal3a
         Norder = KB2
 
         'Gauss Point
-        PosGaus(3) = CSng(0.7745967)
+        PosGaus(3) = 0.7745967!
         PosGaus(1) = -PosGaus(3)
         PosGaus(2) = 0
-        WeightG(1) = CSng(0.5555556)
+        WeightG(1) = 0.5555556!
         WeightG(3) = WeightG(1)
-        WeightG(2) = CSng(0.8888889)
+        WeightG(2) = 0.8888889!
 
     End Sub
 
@@ -404,11 +404,11 @@ Public Class FEM3VCal3a
         End If
 
         rsec2a = 3600 * date1.Hour + 60 * date1.Minute + date1.Second
-        rsec1 = CSng(rsec2a + 0.001 * date1.Millisecond)
+        rsec1 = rsec2a + 0.001 * date1.Millisecond
 
         rsec2a = 3600 * date2.Hour + 60 * date2.Minute + date2.Second
         rsec2 += rsec2a
-        rsec2 = CSng(rsec2 + 0.001 * date2.Millisecond)
+        rsec2 = rsec2 + 0.001 * date2.Millisecond
         TimeLap = rsec2 - rsec1
 
     End Function

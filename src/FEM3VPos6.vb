@@ -165,7 +165,7 @@ Public Class FEM3VPos6
             ' Picture size leaves 208 pixels for the left panel and 160 for the top controls.
             PictureBox1.Size = New System.Drawing.Size(Me.ClientSize.Width - 208, Me.ClientSize.Height - 160)
         Else
-            SetDesktopBounds((0), (0), (824), (651))
+            SetDesktopBounds(0, 0, 824, 651)
             PictureBox1.Size = New System.Drawing.Size(600, 450)
         End If
 		InitFlag = 2
@@ -1166,7 +1166,7 @@ Public Class FEM3VPos6
             DesktopBounds = Screen.PrimaryScreen.WorkingArea
             PictureBox1.Size = New System.Drawing.Size(Me.ClientSize.Width - 208, Me.ClientSize.Height - 160)
         Else
-            SetDesktopBounds((0), (0), (824), (651))
+            SetDesktopBounds(0, 0, 824, 651)
             PictureBox1.Size = New System.Drawing.Size(600, 450)
         End If
         If FEM3VCom.KindVEqua = 0 Then

@@ -2553,7 +2553,7 @@ Lp30:
         Dim S4 As String
         Dim I, J As Integer
         Dim AA, AAi, AAr, AAABS As Single
-        Dim L3, L2, L1 As Integer
+        Dim L2, L1 As Integer
 
         S2 = ""
         S4 = "-------------------------------------------------------"
@@ -2631,8 +2631,7 @@ Lp30:
         SwK.WriteLine(S4)
         ' KindEigen = 1 lists each real mode twice, so number 2*kk refers to the same vector.
         If KindEigen = 1 Then
-            L3 = 2 * kk
-            S2 = "＜固有ベクトル＞  No.," + Str(L3)
+            S2 = "＜固有ベクトル＞  No.," + Str(2 * kk)
             SwK.WriteLine(S2)
             SwK.WriteLine("  前記ベクトルと同じ")
             SwK.WriteLine(S4)
@@ -4177,7 +4176,7 @@ Lp30:
 
         '----------------------------------------------------------------------
         Dim S, S2 As String
-        Dim IGauss, J, IJK, Ijj, Jk, M, K, Iik As Integer
+        Dim J, IJK, Ijj, Jk, M, K, Iik As Integer
         Dim LK, MK, JK1, LKL, INBBR As Integer
         Dim Jbega, Jendd, Jst, IKOU As Integer
         Dim Kou1, Kou2 As Single
@@ -4192,8 +4191,7 @@ Lp30:
 
         S2 = ""
         S = "ｿﾙﾊﾞｰ1 計算中   "
-        IGauss = 1
-        Call TimCal(IGauss, S2)
+        Call TimCal(1, S2)
         S = S + S2
 
         Gbg.Clear(System.Drawing.Color.White)
@@ -4290,8 +4288,7 @@ Lp30:
 
         S2 = ""
         S = "ｿﾙﾊﾞｰ2 計算中   "
-        J = 1
-        Call TimCal(J, S2)
+        Call TimCal(1, S2)
         S = S + S2
         Gbg.Clear(System.Drawing.Color.White)
         Gbg.DrawString(S, NgF, NgB, 1, 1)
@@ -4662,9 +4659,7 @@ Lp30:
 
         Call EVecCalc(I)
 
-        L = 1
-
-        Call TimCal(L, S)
+        Call TimCal(1, S)
         NMem = Int(FreeMemoryGet() / 1000.0#)
 
         S = "END   " + S + "   " + Str(NMem) + "MB free"
@@ -4681,7 +4676,6 @@ Lp30:
 
         If KindBatch = 0 Then
             Dim S5, S6 As String
-            Dim I0 As Integer
 
             S5 = vbCrLf
             S = "計算が終了しました。"
@@ -4694,11 +4688,10 @@ Lp30:
                 I = 2 * Mset
             End If
             If I <= 10 Then
-                I0 = I
+                L = I
             Else
-                I0 = 10
+                L = 10
             End If
-            L = I0
             For I = 1 To L
                 S6 = Str(I)
                 If KindEigen = 1 Then

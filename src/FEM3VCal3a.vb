@@ -425,7 +425,6 @@ Public Class FEM3VCal3a
         Dim br As SolidBrush = New SolidBrush(Color.Black)
         Dim tim As Date
         Dim tim1, txt, tim2 As String
-        Dim indigit As Integer
         Dim cr_bar_Renamed, d, rou As Single
 
         Me.Show()
@@ -433,8 +432,7 @@ Public Class FEM3VCal3a
         tim2 = ""
         tim1 = ""
 
-        indigit = 0
-        Call TimCal(indigit, tim2)
+        Call TimCal(0, tim2)
         Label1.Text = "計算実施中！"
         Label2.Text = "しばらくお待ちください。"
         Label3.Text = ""
@@ -448,8 +446,7 @@ Public Class FEM3VCal3a
         ' element.
         d = Fw2 / Nelem
 
-        Dim jcritb, rem1, time1, [rem] As Single
-        jcritb = Nelem
+        Dim rem1, time1, [rem] As Single
 
         'start
         Call InitialSet1()
@@ -477,7 +474,7 @@ Public Class FEM3VCal3a
                 rem1 = c
                 tim = Now
                 time1 = TimeLap(Timst, tim)
-                [rem] = jcritb - rem1
+                [rem] = Nelem - rem1
 
                 Call ReqTime(rem1, [rem], time1)
                 cd1 = 0
@@ -498,8 +495,7 @@ Public Class FEM3VCal3a
         fn.Dispose()
         br.Dispose()
 
-        indigit = 1
-        Call TimCal(indigit, tim2)
+        Call TimCal(1, tim2)
 
         txt = "END   " & tim2
         Label1.Text = "計算終了！"

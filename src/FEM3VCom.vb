@@ -1976,13 +1976,12 @@ Public Sub PaintExe(ByRef gr As System.Drawing.Graphics, ByVal ncount As Integer
     Dim i As Integer
     Dim PArr(ncount - 1) As System.Drawing.Point
     Dim hb1 As New SolidBrush(colorx)
-    Dim hb As System.Drawing.Brush = hb1
     '
     For i = 1 To ncount
         PArr(i - 1).X = Xdraw(i)
         PArr(i - 1).Y = Ydraw(i)
     Next i
-    gr.FillPolygon(hb, PArr)
+    gr.FillPolygon(hb1, PArr)
     hb1.Dispose()
     If kind <= 0 Then Exit Sub
     gr.DrawPolygon(System.Drawing.Pens.Black, PArr)
@@ -2152,7 +2151,7 @@ End Sub
 ''' </summary>
 Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
     Dim XX, xy, ix, iy, ksign As Integer
-    Dim ss As String, ds2 As Single, dsine As Single
+    Dim ss As String, ds2 As Single
     '
     '   マウスの移動座標
     '
@@ -2220,8 +2219,7 @@ Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
             End If
     End Select
     ds2 = Math.Sqrt(XX * XX + xy * xy)           '長さ
-    dsine = ksign * 3.0# * ds2 / 50.0#      '５０ピクセルで３度
-    theta = dsine                                     '回転角度
+    theta = ksign * 3.0# * ds2 / 50.0#      '回転角度（５０ピクセルで３度）
 End Sub
 
 ''' <summary>

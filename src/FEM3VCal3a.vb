@@ -144,12 +144,11 @@ Public Class FEM3VCal3a
 
     Private Sub InitialSet1()
 
-        Dim i, i1, i2, KB2, ii, kr1, kr2, kr3 As Integer
-        Dim i3, nn, nn1, n1, n2, n2a, nn2, n3, nn3 As Integer
-        Dim nn5, np, nr, nrr, ia, ib, i4, nn4 As Integer
-        Dim Nsum, k, K1, nn6, K2, K3, K4 As Integer
+        Dim i, i1, i2, KB2, kr1, kr2 As Integer
+        Dim nn, nn1, n1, n2, n2a, nn2, nn3 As Integer
+        Dim nn5, nn4 As Integer
+        Dim nn6 As Integer
         Dim n, nn7, nn10, J As Integer
-        Dim w, ww As Single
         Dim nn8 As Integer
         Dim ln As Integer = 0
 

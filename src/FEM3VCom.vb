@@ -110,7 +110,7 @@ Public Xmouse(2), Ymouse(2) As Single
 '=========================================================================
 
 Public Sub AdjustRatio(ByRef ratio As Single)
-    Dim ax As Single, bx As Single, cx As Single, vx As Single, mx As Integer
+    Dim bx As Single, cx As Single, mx As Integer
     ' A ratio of 0 or one that is not finite (no displacement, or no extent) has no digits to
     ' adjust, and the loops below would not end; the factor is then 1.
     If Not (ratio > 0 And ratio < Single.MaxValue) Then ratio = 1 : Exit Sub
@@ -154,7 +154,7 @@ End Sub
 Public Sub AxisCheck(ByVal k1 As Integer, ByVal k2 As Integer, ByRef rlenmax As Single, _
                      ByRef axmax() As Single, ByRef axmin() As Single, ByRef xdb() As Single, _
                      ByRef ydb() As Single, ByRef zdb() As Single)
-    Dim i, j, k, ib, ic, kp, kx, iens, ka, kb, kc As Integer, a As Single
+    Dim i, j, ic, iens, ka, kb As Integer, a As Single
     '
     '   最大最小
     '
@@ -205,7 +205,7 @@ End Sub
 Public Sub AxisCheckS(ByVal k1 As Integer, ByRef k2 As Integer, ByRef xmin As Single, _
                      ByRef xmax As Single, ByRef ymin As Single, ByRef ymax As Single, _
                      ByRef xdb() As Single, ByRef ydb() As Single)
-    Dim i, j, k, ib, ic, kp, kx, iens, ka, kb As Integer, a As Single
+    Dim i, ic, iens, ka, kb As Integer
     '
     '   最大最小
     '
@@ -312,7 +312,7 @@ End Sub
 ''' dampers whose second node is ≤ 0 are skipped.
 ''' </summary>
 Public Sub BandWidth2(ByRef mb As Integer, kcbuf() As Integer)
-    Dim ID, IT, ITB, [IN], IE, JE, j1, KL2, KDIF, MBB1, j, kp, jx, jy, iens As Integer
+    Dim ID, [IN], IE, JE, KDIF, MBB1, kp, jx, jy, iens As Integer
     '
     If KindElem = 0 Then iens = 20
     KDIF = 0
@@ -384,10 +384,10 @@ End Sub
 Private Sub CrosPoint(ByRef alphab As Single, ByRef beta As Single, _
         eps As Single, xbuf() As Single, ybuf() As Single, _
         xbufc() As Single, ybufc() As Single)
-    Dim bp As Single, eps2, a1dif, a2dif As Single, a3dif As Single, a As Single
+    Dim eps2, a1dif, a2dif As Single
     Dim b1dif As Single, b2dif As Single
     Dim a1, a2, a3 As Single, b1, b2 As Single, delt As Single, ix, j1, j2 As Single
-    Dim alph, bet, rlinel, rlinec As Single
+    Dim rlinel, rlinec As Single
     '
     alphab = -1.0# : eps2 = eps * eps
     '
@@ -462,7 +462,6 @@ End Sub
 ''' KdataChange.
 ''' </summary>
 Public Sub DataStoreCheck(ByRef ix As Integer)
-    Dim STRZ As String, A1 As String, IX1 As Integer, ss As String, kip As Integer
     Dim aa As String, bb As String
     '
     ix = 0
@@ -881,7 +880,7 @@ End Sub
 ''' </summary>
 Public Sub DfileOutU(ByVal fxx As String)
     Dim StFile As String, A1 As String
-    Dim i, j As Integer, cc As String, ksign As Integer
+    Dim i, j As Integer
     '
     StFile = fxx
     Dim writer As New StreamWriter(StFile)
@@ -1011,7 +1010,7 @@ End Sub
 ''' drawn.
 ''' </summary>
 Public Function DispMax(ByVal k1 As Integer, ByRef k2 As Integer, ByRef tdb(,) As Single) As Single
-    Dim i, j, ic, ja, ka, kb, jx, iens As Integer, ab, dsmax As Single
+    Dim i, j, ic, ja, iens As Integer, ab, dsmax As Single
     '
     '   変位の最大値
     '
@@ -1038,7 +1037,7 @@ End Function
 ''' extent. Example: extent 2 and displacement 0.003 give 33.
 ''' </summary>
 Public Sub DispRateSet(ByRef ratio As Single, ByVal tfdb(,) As Single)
-    Dim lenmax, ddmax, ax As Single, bx, cx, vx As Single, mx As Integer
+    Dim lenmax, ddmax As Single
     '
     Call AxisCheck(KE1, KE2, lenmax, AxisMax, AxisMin, Xdata, Ydata, Zdata)
     ddmax = DispMax(KE1, KE2, tfdb)
@@ -1467,7 +1466,7 @@ End Sub
 ''' Cuts at the first period, so "a.b.dat" gives "a".
 ''' </summary>
 Public Sub FileName(ByVal fxx As String, ByRef fxb As String)
-    Dim j, k As Integer, ss As String
+    Dim j As Integer
     '
     j = InStr(fxx, ".")
     If j > 0 Then
@@ -1571,7 +1570,7 @@ End Sub
 ''' derivatives Dx, Dy, Dz. RJmat rows are d/ds, d/dt, d/du; columns are x, y, z.
 ''' </summary>
 Public Sub JacobElem(ByVal ie As Integer, ByVal numg As Integer, ByRef dj As Single)
-    Dim kxx As Integer, bb As Single, lxyz As Integer, ss As String
+    Dim bb As Single, ss As String
     '
     '   Initial work for Jacobian
     '
@@ -1915,7 +1914,7 @@ End Sub
 '   ファイル操作　関係----------------------------------------------------
     '
 Public Sub OptFileIn()
-    Dim StFile As String, FileNo As Integer
+    Dim StFile As String
     StFile = DirOpen + "\FEM3VMenu.tmp"
     On Error GoTo ErrorHandler
     Dim reader As New StreamReader(StFile)
@@ -1938,7 +1937,7 @@ ErrorHandler:
 End Sub
 
 Public Sub OptFileOut()
-    Dim StFile As String, FileNo As Integer
+    Dim StFile As String
     '
     StFile = DirOpen + "\FEM3VMenu.tmp"
     Dim writer As New StreamWriter(StFile)
@@ -2028,7 +2027,7 @@ End Sub
 ''' 9.4 hides its element. Elements are never set back to drawn here.
 ''' </summary>
 Public Sub PlaneCutElem()
-    Dim i, j, k, m, n, jxe As Integer, v As Single
+    Dim j, k, m, jxe As Integer, v As Single
     Dim flg As Integer, pp As Single
     '
     If KindElem = 0 Then jxe = 20
@@ -2072,7 +2071,7 @@ End Sub
 ''' </summary>
 Public Sub PnumImproveNew(ByRef mb As Integer, ByVal mbx As Integer, xbuf() As Single, _
                     ByVal ybuf() As Single, ByVal zbuf() As Single)
-    Dim I, J, K, KX, KY, KMB, KMBX, j1, j17, kx1, ky1 As Integer, D, RST As Single
+    Dim I, J, KX, KMBX, j1, j17, kx1, ky1 As Integer, D As Single
     Dim axminx(3), axminy(3), Nsort(3), Nsx(3), N0(Npoint) As Integer
     Dim dyz(3) As Single
     '
@@ -2150,8 +2149,8 @@ End Sub
 ''' 0, so theta is 0. kind is ByVal, so the change to it stays local.
 ''' </summary>
 Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
-    Dim XX, xy, ix, iy, ksign As Integer
-    Dim ss As String, ds2 As Single
+    Dim XX, xy, ksign As Integer
+    Dim ds2 As Single
     '
     '   マウスの移動座標
     '
@@ -2354,7 +2353,7 @@ End Sub
 Public Sub ShellSort2(kbuf() As Integer, ByRef kcbuf() As Integer, ByVal xbuf() As Single, _
                     ByVal ybuf() As Single, ByVal zbuf() As Single)
     Dim kdata(Npoint) As Integer, sortdata(Npoint) As Single
-    Dim i, j, k, ic As Integer
+    Dim i, ic As Integer
     '
     '   kcbuf=節点の新しい番号
     '
@@ -2434,7 +2433,6 @@ End Sub
 ''' runs opposite to face 1.
 ''' </summary>
 Public Sub SurfaceSet(ByVal ib As Integer, ByVal kb As Integer, ByRef kbuf() As Integer)
-    Dim i As Integer
     '
     '  kb番目の面に、ib番要素の節点８個を入れる
     '
@@ -2479,7 +2477,7 @@ End Sub
 ''' </summary>
 Public Sub SurfaceVector(ByVal planevec() As Single, ByVal xbuf() As Single, _
                          ByVal ybuf() As Single, ByVal zbuf() As Single)
-    Dim df As Single, p1, p2, p3, ab As Single
+    Dim p1, p2, p3, ab As Single
     '
     '   単位法線ベクトルの成分を求める
     '

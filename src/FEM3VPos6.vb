@@ -281,7 +281,7 @@ Public Class FEM3VPos6
 		Dim pen As New Drawing.Pen(Color.Blue)
 		pen.Width = LineWidth
 		Dim i As Integer
-		Dim n, k, m As Integer
+		Dim n As Integer
 		Dim s, sb, px, py, pxb, pyb As Single
 		Dim nlim As Integer
 		If FEM3VCom.KindElem = 0 Then nlim = 8
@@ -362,11 +362,11 @@ Public Class FEM3VPos6
 	Private Sub DrawExecute(ByRef gr As System.Drawing.Graphics)
 
 		Dim s1, s2 As String
-		Dim i, ne, kind, kbuf, k1, k2 As Integer
-		Dim rbuf, rat, rwb, rhb, sbuf, rmag As Single
+		Dim i, kbuf, k1, k2 As Integer
+		Dim rbuf, rwb, rhb, rmag As Single
 		rwb = gr.DpiX
         rhb = gr.DpiY
-		Dim rlenmax, rxl, rxr, ryb, ryt As Single
+		Dim rlenmax, rxl, ryb As Single
 		Dim xm0, xm1, ym0, ym1 As Single
         rxl = FEM3VCom.Xupper - FEM3VCom.Xlower
 		Dim deltamax As Single = 0
@@ -542,8 +542,8 @@ Public Class FEM3VPos6
 
 		Dim s1 As String
         Dim s2, s3, s4 As String
-		Dim i, k, nb, ml As Integer
-		Dim p1, p2, w, h, d As Single
+		Dim k, nb, ml As Integer
+		Dim w, h, d As Single
 		Dim x(3), xs, ys As Single
 		Dim pen As New Drawing.Pen(Color.Purple)
 		pen.Width = 3
@@ -636,7 +636,7 @@ Public Class FEM3VPos6
 		Dim pen As New Drawing.Pen(Color.Blue)
 		pen.Width = LineWidth
 		Dim i, j, k, n, nh, nlim, ne, nhmax, n1, n2 As Integer
-        Dim px, py, pxb, pyb, x5, y5, x6, y6 As Single
+        Dim pxb, pyb, x5, y5, x6, y6 As Single
         If FEM3VCom.KindElem = 0 Then
             ' For KindElem 0, each element has 6 faces of 8 nodes. Without hidden surfaces, shared
             ' faces are drawn twice.
@@ -827,7 +827,7 @@ Public Class FEM3VPos6
 	Private Sub PictureBox1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
 
 		Dim p1, p2, xs, ys As Single
-		Dim k, kp As Integer
+		Dim kp As Integer
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Left
                 If KeyShift > 0 Then
@@ -875,7 +875,7 @@ Public Class FEM3VPos6
 	End Sub
 	Private Sub PictureBox1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-		Dim km, mx0, my0, i As Integer
+		Dim km, mx0, my0 As Integer
 		Dim xx, yy, dx0, dy0 As Single
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If KeyShift > 0 Then

@@ -13,7 +13,7 @@ Public Class FEM3VCal3a
         Dim a As Integer
         Dim IN1, IN2, IN3 As Integer
         Dim J As Integer = 0
-        Dim dx As Single
+        Dim dvol As Single
         Dim Vol, emass As Single
 
         Dim i1, i2, i3 As Integer
@@ -33,8 +33,8 @@ Public Class FEM3VCal3a
                     zg = PosGaus(i3)
                     Call ShapeFunc(1, xg, yg, zg)
                     Call JacobElem(ie, J, Vol)
-                    dx = Vol * WeightG(i1) * WeightG(i2) * WeightG(i3)
-                    emass = rou * dx
+                    dvol = Vol * WeightG(i1) * WeightG(i2) * WeightG(i3)
+                    emass = rou * dvol
                     VolTAmass += emass
 
                     For a = 1 To 20
@@ -75,7 +75,7 @@ Public Class FEM3VCal3a
     Private Sub ElemMatrix(ByVal ie As Integer, ByRef kb As Integer, ByRef rou As Single)
 
         Dim IN1, IN2 As Integer
-        Dim inod, ip, nmat, J As Integer
+        Dim inod, ip, mat, J As Integer
         Dim ln As Integer = 0
 
         If KindElem = 0 Then
@@ -83,12 +83,12 @@ Public Class FEM3VCal3a
         End If
 
         'mat
-        nmat = NumMat(ie)
+        mat = NumMat(ie)
         ' kb keeps the last material number between calls, so RouMat is read only when the
         ' material changes. The caller must pass the same variables for every element.
-        If nmat <> kb Then
-            kb = nmat
-            rou = RouMat(nmat)
+        If mat <> kb Then
+            kb = mat
+            rou = RouMat(mat)
         End If
 
         'mass
@@ -423,13 +423,13 @@ Public Class FEM3VCal3a
         Dim fn As Font = New Font("ＭＳ ゴシック", 9)
         Dim br As SolidBrush = New SolidBrush(Color.Black)
         Dim tim As Date
-        Dim tim1, txt, tim2 As String
-        Dim cr_bar_Renamed, d, rou As Single
+        Dim Ff, txt, tim2 As String
+        Dim crbar, d, rou As Single
 
         Me.Show()
 
         tim2 = ""
-        tim1 = ""
+        Ff = ""
 
         Call TimCal(0, tim2)
         Label1.Text = "計算実施中！"
@@ -440,32 +440,32 @@ Public Class FEM3VCal3a
         Fw1 = 0.0
         Fw2 = 100.0
 
-        cr_bar_Renamed = 0.0
+        crbar = 0.0
         ' Each element advances the bar by 100/Nelem, so the bar reaches 100 after the last
         ' element.
         d = Fw2 / Nelem
 
-        Dim rem1, time1, [rem] As Single
+        Dim rem1, time1, rmesh As Single
 
         'start
         Call InitialSet1()
 
-        Dim ie, cd1, c As Integer
+        Dim kb, cd1, c As Integer
 
-        ' ie serves as ElemMatrix's material cache. Starting it at 0 forces a density lookup on
+        ' kb serves as ElemMatrix's material cache. Starting it at 0 forces a density lookup on
         ' the first element unless that element's material number is 0.
-        ie = 0
+        kb = 0
         cd1 = 0
         Application.DoEvents()
 
         Dim c1 As Integer = 0
         For c = 1 To Nelem
 
-            Call ElemMatrix(c, ie, rou)
+            Call ElemMatrix(c, kb, rou)
             Call Store()
 
-            cr_bar_Renamed += d
-            ProgressBar1.Value = CInt(cr_bar_Renamed)
+            crbar += d
+            ProgressBar1.Value = CInt(crbar)
 
             ' The time estimate is redrawn every 10th element and DoEvents runs every 100th, which
             ' keeps the UI cost low while the window stays responsive.
@@ -473,9 +473,9 @@ Public Class FEM3VCal3a
                 rem1 = c
                 tim = Now
                 time1 = TimeLap(Timst, tim)
-                [rem] = Nelem - rem1
+                rmesh = Nelem - rem1
 
-                Call ReqTime(rem1, [rem], time1)
+                Call ReqTime(rem1, rmesh, time1)
                 cd1 = 0
             Else
                 cd1 += 1
@@ -506,8 +506,8 @@ Public Class FEM3VCal3a
 
         If MsgBox(txt, MsgBoxStyle.YesNo, "ファイル保存") = MsgBoxResult.Yes Then
             KindVEqua = 0
-            FileName(Fstruct, tim1)
-            Fm = tim1 & "V.dat"
+            FileName(Fstruct, Ff)
+            Fm = Ff & "V.dat"
             InOut = 1
 
             Dim od As AnalDat6 = New AnalDat6()

@@ -312,7 +312,7 @@ End Sub
 ''' dampers whose second node is ≤ 0 are skipped.
 ''' </summary>
 Public Sub BandWidth2(ByRef mb As Integer, kcbuf() As Integer)
-    Dim ID, [IN], IE, JE, KDIF, MBB1, kp, jx, jy, iens As Integer
+    Dim ID, IE, JE, KDIF, MBB1, kp, jx, jy, iens As Integer
     '
     If KindElem = 0 Then iens = 20
     KDIF = 0
@@ -321,10 +321,10 @@ Public Sub BandWidth2(ByRef mb As Integer, kcbuf() As Integer)
     '
     For IE = 1 To Nelem
         For ID = 1 To iens - 1
-            [IN] = NNelem(IE, ID)
+            JX = NNelem(IE, ID)
             For JE = ID + 1 To iens
                 JY = NNelem(IE, JE)
-                MBB1 = Math.Abs(kcbuf([IN]) - kcbuf(JY))
+                MBB1 = Math.Abs(kcbuf(JX) - kcbuf(JY))
                 If MBB1 > KDIF Then KDIF = MBB1
             Next JE
         Next ID
@@ -386,7 +386,7 @@ Private Sub CrosPoint(ByRef alphab As Single, ByRef beta As Single, _
         xbufc() As Single, ybufc() As Single)
     Dim eps2, a1dif, a2dif As Single
     Dim b1dif As Single, b2dif As Single
-    Dim a1, a2, a3 As Single, b1, b2 As Single, delt As Single, ix, j1, j2 As Single
+    Dim a1, a2, a3 As Single, b1, b2 As Single, delt As Single, ix, xc, yc As Single
     Dim rlinel, rlinec As Single
     '
     alphab = -1.0# : eps2 = eps * eps
@@ -403,27 +403,27 @@ Private Sub CrosPoint(ByRef alphab As Single, ByRef beta As Single, _
     If rlinel < eps Or rlinec < eps Then Exit Sub
     '
     If Math.Abs(a1dif) < eps And Math.Abs(b2dif) < eps Then        '    線1が水平で線2が垂直
-        j1 = xbufc(1)
-        j2 = ybuf(1)                                        '交点(xbufc(1), ybuf(1))
-        a2 = j1 - xbuf(1)
-        b2 = j2 - ybufc(1)
+        xc = xbufc(1)
+        yc = ybuf(1)                                        '交点(xbufc(1), ybuf(1))
+        a2 = xc - xbuf(1)
+        b2 = yc - ybufc(1)
         ' A product (p - end1)(p - end2) below eps² means p lies between the two ends, with a
         ' small margin, because the product is negative inside the span. Example: ends 0 and 10
         ' with p = 4 give -24.
-        ix = a2 * (j1 - xbuf(2))
-        a1 = b2 * (j2 - ybufc(2))
+        ix = a2 * (xc - xbuf(2))
+        a1 = b2 * (yc - ybufc(2))
         If ix < eps2 And a1 < eps2 Then    '　線はそれぞれ内転している
             alphab = Math.Abs(a2) / rlinel
             beta = Math.Abs(b2) / rlinec
             Exit Sub
         End If
     ElseIf Math.Abs(a2dif) < eps And Math.Abs(b1dif) < eps Then    '    線1が垂直で線2が水平
-        j1 = xbuf(1)
-        j2 = ybufc(1)                                        '交点(xbuf(1), ybufc(1))
-        a2 = j2 - ybuf(1)
-        b2 = j1 - xbufc(1)
-        ix = a2 * (j2 - ybuf(2))
-        a1 = b2 * (j1 - xbufc(2))
+        xc = xbuf(1)
+        yc = ybufc(1)                                        '交点(xbuf(1), ybufc(1))
+        a2 = yc - ybuf(1)
+        b2 = xc - xbufc(1)
+        ix = a2 * (yc - ybuf(2))
+        a1 = b2 * (xc - xbufc(2))
         If ix < eps2 And a1 < eps2 Then    '　線はそれぞれ内転している
             alphab = Math.Abs(a2) / rlinel
             beta = Math.Abs(b2) / rlinec
@@ -436,19 +436,19 @@ Private Sub CrosPoint(ByRef alphab As Single, ByRef beta As Single, _
         b1 = a1 * xbuf(1) + a2 * ybuf(1) : b2 = b1dif * xbufc(1) + b2dif * ybufc(1)
         delt = a1 * b2dif - a2 * b1dif
         If Math.Abs(delt) <= eps2 Then Exit Sub
-        j1 = (b1 * b2dif - b2 * a2) / delt                              '交点
-        j2 = (b2 * a1 - b1 * b1dif) / delt
-        a2 = j1 - xbuf(1)
-        b2 = j2 - ybuf(1)
-        ix = a2 * (j1 - xbuf(2))
-        a1 = b2 * (j2 - ybuf(2))
+        xc = (b1 * b2dif - b2 * a2) / delt                              '交点
+        yc = (b2 * a1 - b1 * b1dif) / delt
+        a2 = xc - xbuf(1)
+        b2 = yc - ybuf(1)
+        ix = a2 * (xc - xbuf(2))
+        a1 = b2 * (yc - ybuf(2))
         ' Both the x span and the y span are checked, so the crossing must lie inside the bounding
         ' box of each segment.
         If ix < eps2 And a1 < eps2 Then    '　線はそれぞれ内転している
-            b1 = j1 - xbufc(1)
-            a3 = j2 - ybufc(1)
-            ix = b1 * (j1 - xbufc(2))
-            a1 = a3 * (j2 - ybufc(2))
+            b1 = xc - xbufc(1)
+            a3 = yc - ybufc(1)
+            ix = b1 * (xc - xbufc(2))
+            a1 = a3 * (yc - ybufc(2))
             If ix < eps2 And a1 < eps2 Then    '　線はそれぞれ内転している
                 alphab = Math.Sqrt(a2 * a2 + b2 * b2) / rlinel
                 beta = Math.Sqrt(b1 * b1 + a3 * a3) / rlinec
@@ -1055,7 +1055,7 @@ End Sub
 ''' </summary>
 Private Sub DistComp(ByRef ic As Integer, kbuf() As Integer)
     Dim i, j, ia, ib, ja, jb, jxsurf As Integer, xd, yd, zd As Single
-    Dim xs, ys, zs, cros, dpi, dub, px, d0, d As Single, krr As Integer
+    Dim xs, ys, zs, cros, crosb, dub, px, d0, d As Single, krr As Integer
     Dim xg(2), yg(2), xb(2), yb(2) As Single
     '
     '　各囲い線が交われば交点の前後を，交わらなければ形状中心の前後を判断
@@ -1110,7 +1110,7 @@ Private Sub DistComp(ByRef ic As Integer, kbuf() As Integer)
             yb(1) = Yscreen(ja)
             xb(2) = Xscreen(jb)
             yb(2) = Yscreen(jb)
-            CrosPoint(cros, dpi, dub, xg, yg, xb, yb)
+            CrosPoint(cros, crosb, dub, xg, yg, xb, yb)
             '
             '   交わる線分が見つかれば，前後を判断するため，交点のモデル座標を求める
             '
@@ -1166,9 +1166,9 @@ contA:
     zs = 1.0 - cros : zs = zs * Zmodel(ia) + cros * Zmodel(ib) - Eyeh
     d0 = xs * xs + ys * ys + zs * zs
     '
-    xs = 1.0 - dpi : xs = xs * Xmodel(ja) + dpi * Xmodel(jb)
-    ys = 1.0 - dpi : ys = ys * Ymodel(ja) + dpi * Ymodel(jb) + Rlenmodel
-    zs = 1.0 - dpi : zs = zs * Zmodel(ja) + dpi * Zmodel(jb) - Eyeh
+    xs = 1.0 - crosb : xs = xs * Xmodel(ja) + crosb * Xmodel(jb)
+    ys = 1.0 - crosb : ys = ys * Ymodel(ja) + crosb * Ymodel(jb) + Rlenmodel
+    zs = 1.0 - crosb : zs = zs * Zmodel(ja) + crosb * Zmodel(jb) - Eyeh
     d = xs * xs + ys * ys + zs * zs
     '
     If d0 < d Then ic = 0 Else ic = 1
@@ -2149,26 +2149,26 @@ End Sub
 ''' 0, so theta is 0. kind is ByVal, so the change to it stays local.
 ''' </summary>
 Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
-    Dim XX, xy, ksign As Integer
+    Dim XX, yy, ksign As Integer
     Dim ds2 As Single
     '
     '   マウスの移動座標
     '
     XX = Xmouse(2) - Xmouse(1)
-    xy = Ymouse(2) - Ymouse(1)
+    yy = Ymouse(2) - Ymouse(1)
     '
     '   回転中心との関係を見る
     '
     Select Case kind
         Case 1
             If XX > 0 Then
-                If xy >= 0 Then
+                If yy >= 0 Then
                     ksign = -1
                 Else
                     kind = 0       '   無効
                 End If
             Else
-                If xy >= 0 Then
+                If yy >= 0 Then
                     kind = 0
                 Else
                     ksign = 1
@@ -2176,13 +2176,13 @@ Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
             End If
         Case 2
             If XX > 0 Then
-                If xy >= 0 Then
+                If yy >= 0 Then
                     kind = 0
                 Else
                     ksign = -1
                 End If
             Else
-                If xy >= 0 Then
+                If yy >= 0 Then
                     ksign = 1
                 Else
                     kind = 0
@@ -2190,13 +2190,13 @@ Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
             End If
         Case 3
             If XX > 0 Then
-                If xy >= 0 Then
+                If yy >= 0 Then
                     ksign = 1
                 Else
                     kind = 0
                 End If
             Else
-                If xy >= 0 Then
+                If yy >= 0 Then
                     kind = 0
                 Else
                     ksign = -1
@@ -2204,20 +2204,20 @@ Public Sub RotateCalc(ByVal kind As Integer, ByRef theta As Single)
             End If
         Case 4
             If XX > 0 Then
-                If xy >= 0 Then
+                If yy >= 0 Then
                     kind = 0
                 Else
                     ksign = 1
                 End If
             Else
-                If xy >= 0 Then
+                If yy >= 0 Then
                     ksign = -1
                 Else
                     kind = 0
                 End If
             End If
     End Select
-    ds2 = Math.Sqrt(XX * XX + xy * xy)           '長さ
+    ds2 = Math.Sqrt(XX * XX + yy * yy)           '長さ
     theta = ksign * 3.0# * ds2 / 50.0#      '回転角度（５０ピクセルで３度）
 End Sub
 

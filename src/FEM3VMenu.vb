@@ -198,8 +198,8 @@ Public Class FEM3VMenu
         ' AnalDat6 serves both load and save. InOut 1 goes with the save items and 0 with the load
         ' items.
         InOut = 1
-        Dim NmdForm As New AnalDat6
-        NmdForm.Show()
+        Dim Fem3VDatForm As New AnalDat6
+        Fem3VDatForm.Show()
     End Sub
 
     Private Sub MenuFile0_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFile0.Click
@@ -208,8 +208,8 @@ Public Class FEM3VMenu
         ' guard precedes calculation, post-processing and exit.
         Call DataStoreCheck(EndCode) : If EndCode = vbNo Then Exit Sub
         InOut = 0
-        Dim NmdForm As New AnalDat6
-        NmdForm.Show()
+        Dim Fem3VDatForm As New AnalDat6
+        Fem3VDatForm.Show()
 
     End Sub
 
@@ -220,8 +220,8 @@ Public Class FEM3VMenu
 
     Private Sub MenuFile2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFile2.Click
         InOut = 1
-        Dim NmdForm As New AnalDat6
-        NmdForm.Show()
+        Dim Fem3VDatForm As New AnalDat6
+        Fem3VDatForm.Show()
 
     End Sub
    

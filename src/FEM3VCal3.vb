@@ -1153,7 +1153,7 @@ Lp30:
     Private Sub BmatSet(ByVal bsum As Double, ByVal bpro As Double, ByVal nmatp As Integer)
 
         Dim I, J, K As Integer
-        Dim L As Double
+        Dim Sum As Double
         Dim Bndash(,) As Double
 
         '「QRCalc」の中で実行される。QRCalc を複雑にしない
@@ -1172,14 +1172,14 @@ Lp30:
 
         For I = 1 To nmatp
             For J = 1 To nmatp
-                L = 0.0#
+                Sum = 0.0#
                 For K = 1 To nmatp
-                    L = L + Amatrix(I, K) * Amatrix(K, J)
+                    Sum = Sum + Amatrix(I, K) * Amatrix(K, J)
                 Next K
                 If (I = J) Then
-                    L = L + bpro
+                    Sum = Sum + bpro
                 End If
-                Bmatrix(I, J) = L - Bndash(I, J)
+                Bmatrix(I, J) = Sum - Bndash(I, J)
             Next J
         Next I
 
@@ -1628,8 +1628,8 @@ Lp30:
         Dim Bmax, Br As Double
         Dim Nmatp As Integer
         Dim Bsum, Bpro, Emax, Emax0 As Double
-        Dim Anrm() As Double
-        Dim Sgn() As Double
+        Dim Rsort1() As Double
+        Dim Rsort2() As Double
         Dim Bndash(,) As Double
         Dim Etcm() As Integer
 
@@ -1639,7 +1639,7 @@ Lp30:
         'Ａｋ を得ること自体が目的なので、Ｒｋは考慮しない。
 
         Nmatp = NumL
-        ReDim Qmatrix(Nmatp, Nmatp), Anrm(Nmatp), Sgn(Nmatp)
+        ReDim Qmatrix(Nmatp, Nmatp), Rsort1(Nmatp), Rsort2(Nmatp)
         ReDim Bndash(Nmatp, Nmatp)
 
         Bmax = 0.0#
@@ -1741,7 +1741,7 @@ Lp30:
         ' Rmyu1(),Rmyu2() are the real and imaginary part of
         ' the eigen value on the complex plane, respectively.
 
-        ReDim Etcm(B1), Anrm(B1), Sgn(B1)
+        ReDim Etcm(B1), Rsort1(B1), Rsort2(B1)
 
         ' Selection sort by |lambda|^2, descending, over the first B1 = NumL - 2 slots. Etcm(0) is
         ' a spare slot that absorbs the reset while Ietc is 0.
@@ -1759,12 +1759,12 @@ Lp30:
                     End If
                 End If
             Next ICa
-            Anrm(I) = Rmyu1(Ietc)
-            Sgn(I) = Rmyu2(Ietc)
+            Rsort1(I) = Rmyu1(Ietc)
+            Rsort2(I) = Rmyu2(Ietc)
         Next I
         For I = 1 To B1
-            Rmyu1(I) = Anrm(I)
-            Rmyu2(I) = Sgn(I)
+            Rmyu1(I) = Rsort1(I)
+            Rmyu2(I) = Rsort2(I)
         Next I
         ReDim Qmatrix(0, 0)
 
@@ -2146,8 +2146,8 @@ Lp30:
         Dim lmtcnt As Integer
         Dim S2 As String
         Dim s5 As String
-        Dim I, J, K, I2, nrw, ifg As Integer
-        Dim ifg2 As Single
+        Dim I, J, K, I2, nrw, Neq As Integer
+        Dim Zratio As Single
         Dim a1, nud, nim As Double
         Dim Gbg1 As Graphics
         Dim Gbg2 As Graphics
@@ -2169,7 +2169,7 @@ Lp30:
         Gbg2.DrawString(s5, NgF, NgB, 1, 1)
         If KindEigen < 2 Then
             nrw = Mset
-            ifg = n
+            Neq = n
         Else
             nrw = 2 * Mset
         End If
@@ -2230,13 +2230,13 @@ Lp30:
                         For I = 1 To Norder
                             Amatrix(I, I) = Amatrix(I, I) + (a1 * RMmatb(I))
                         Next I
-                        ifg = Norder
+                        Neq = Norder
                     Else
                         lmtcnt = 1
                         '   Given:     Rmyu1(K), Rmyu2(K)
                         '   Retrn.: Amatrix(,), Evector()
                         Call EvecCalc2(nud, nim)
-                        ifg = n
+                        Neq = n
                     End If
                 Else
                     lmtcnt = 2
@@ -2245,31 +2245,31 @@ Lp30:
             If (lmtcnt < 2) Then
                 If (KindEigen < 2) Or (nim = 0.0#) Then
                     ' Setting the first component to 1 removes the free scale. Column 1 moves to
-                    ' the right-hand side and rows and columns 2..ifg are solved, which leaves row
+                    ' the right-hand side and rows and columns 2..Neq are solved, which leaves row
                     ' 1 out for Verification.
                     Evector(1) = 1.0#
                     ' The exchange happens when row 1 has an entry in column 1 and row 2 has none.
                     ' The row with the nonzero coefficient then stays in the solved set, and row 1
                     ' (the one Verification checks) is the row with a zero there.
                     If (Amatrix(1, 1) <> 0.0#) And (Amatrix(2, 1) = 0.0#) Then
-                        For J = 1 To ifg
+                        For J = 1 To Neq
                             a1 = Amatrix(2, J)
                             Amatrix(2, J) = Amatrix(1, J)
                             Amatrix(1, J) = a1
                         Next J
                     End If
-                    For I = 2 To ifg
+                    For I = 2 To Neq
                         Evector(I) = -Amatrix(I, 1)
                         Amatrix(I, 1) = 0.0#
                     Next I
-                    Call GausCalc(ifg)
+                    Call GausCalc(Neq)
                 End If
-                Call EVecNormal(ifg)
-                Call Verification(K, ifg, ifg2)
+                Call EVecNormal(Neq)
+                Call Verification(K, Neq, Zratio)
             End If
-            ' For a skipped conjugate (lmtcnt = 2), ifg2 still holds its partner's value, so both
+            ' For a skipped conjugate (lmtcnt = 2), Zratio still holds its partner's value, so both
             ' entries get the same error.
-            ZError(K) = ifg2
+            ZError(K) = Zratio
             Application.DoEvents()
             Call EVecOut(lmtcnt, K)
             ' Reset after the conjugate so that the next eigenvalue is examined fresh.
@@ -2291,7 +2291,7 @@ Lp30:
         Dim s5 As String
         Dim K, J, I, I2, LMVM, MVM As Integer
         Dim I0, J0 As Integer
-        Dim Amax, Bmax, Buf2(), s3 As Double
+        Dim Rlam2, Ilam2, Buf2(), s3 As Double
         Dim Gbg1 As Graphics
         Dim Gbg2 As Graphics
         Dim NgF As Font
@@ -2314,11 +2314,11 @@ Lp30:
         S2 = ""
         MVM = 2 * Norder
 
-        ' Amax and Bmax are the real and imaginary parts of lambda^2. For alp = -1 and bet = 3,
-        ' Amax = 1 - 9 = -8 and Bmax = -6.
-        Amax = (alp * alp) - (bet * bet)
+        ' Rlam2 and Ilam2 are the real and imaginary parts of lambda^2. For alp = -1 and bet = 3,
+        ' Rlam2 = 1 - 9 = -8 and Ilam2 = -6.
+        Rlam2 = (alp * alp) - (bet * bet)
 
-        Bmax = 2.0# * alp * bet
+        Ilam2 = 2.0# * alp * bet
         ' TKmatb receives R in skyline form. Solver1 overwrites it with its factors, so RKmatb and
         ' Cmatb stay intact for the rebuilds below.
         For I = 1 To NumEff
@@ -2326,7 +2326,7 @@ Lp30:
         Next I
         For I = 1 To Norder
             J = Idiag(I)
-            TKmatb(J) = TKmatb(J) + (Amax * RMmatb(I))
+            TKmatb(J) = TKmatb(J) + (Rlam2 * RMmatb(I))
         Next I
         Call Solver1(Norder)
         For I = 1 To Norder
@@ -2348,7 +2348,7 @@ Lp30:
             Next I
         Next J
         For I = 1 To Norder
-            Amatrix(I, I) = Amatrix(I, I) + (Bmax * RMmatb(I))
+            Amatrix(I, I) = Amatrix(I, I) + (Ilam2 * RMmatb(I))
         Next I
         ' Each column of S is solved against the factored R, so columns Norder+1..2*Norder end up
         ' holding R^-1*S.
@@ -2420,7 +2420,7 @@ Lp30:
         Next J
 
         For I = 1 To Norder
-            Amatrix(I, Norder + I) = Amatrix(I, Norder + I) + (Amax * RMmatb(I))
+            Amatrix(I, Norder + I) = Amatrix(I, Norder + I) + (Rlam2 * RMmatb(I))
         Next I
 
         ' Adding R gives R + S*R^-1*S in the left block.
@@ -2434,9 +2434,9 @@ Lp30:
         Evector(1) = 1.0#
         If (Amatrix(1, 1) <> 0.0#) And (Amatrix(2, 1) = 0.0#) Then
             For J = 1 To Norder
-                Amax = Amatrix(2, J)
+                Rlam2 = Amatrix(2, J)
                 Amatrix(2, J) = Amatrix(1, J)
-                Amatrix(1, J) = Amax
+                Amatrix(1, J) = Rlam2
             Next J
         End If
         For I = 2 To Norder
@@ -2468,7 +2468,7 @@ Lp30:
             Next I
         Next J
         For I = 1 To Norder
-            Amatrix(I, I) = Amatrix(I, I) + (Bmax * RMmatb(I))
+            Amatrix(I, I) = Amatrix(I, I) + (Ilam2 * RMmatb(I))
         Next I
         For J = 1 To Norder
             For I = 1 To Norder
@@ -2510,8 +2510,8 @@ Lp30:
                     Amatrix(I, Norder + J) = -(bet * Cmatb(I2))
                 End If
             Next J
-            Amatrix(I, I) = Amatrix(I, I) + (Amax * RMmatb(I))
-            Amatrix(I, Norder + I) = Amatrix(I, Norder + I) - (Bmax * RMmatb(I))
+            Amatrix(I, I) = Amatrix(I, I) + (Rlam2 * RMmatb(I))
+            Amatrix(I, Norder + I) = Amatrix(I, Norder + I) - (Ilam2 * RMmatb(I))
         Next I
         ' Only the upper band was filled, so (2, 1) is mirrored from (1, 2).
         Amatrix(2, 1) = Amatrix(1, 2)
@@ -3739,7 +3739,7 @@ Lp30:
         '     各行列(M,C,K)を作る。
 
         Dim S, S2 As String
-        Dim I, J, Nmat, ICou As Integer
+        Dim I, J, MbandNew, ICou As Integer
         Dim E, RNU As Single
         Dim Gbg1 As Graphics
         Dim Gbg2 As Graphics
@@ -3772,12 +3772,12 @@ Lp30:
 
         '    節点番号の並べ替えによる帯幅の縮小
         Call BandWidth2(Mband2, Kcomp)
-        Call PnumImproveNew(Nmat, Mband2, Y, Y1, Y2)
+        Call PnumImproveNew(MbandNew, Mband2, Y, Y1, Y2)
         Erase Y, Y1, Y2
         Application.DoEvents()
-        Mband = Nmat
+        Mband = MbandNew
         Call InitialSet1()
-        Call InitialSet2(Nmat)
+        Call InitialSet2(MbandNew)
 
         ICou = 0
         Application.DoEvents()
@@ -3794,7 +3794,7 @@ Lp30:
 
             ' ICou is passed as the previous material number; its starting value of 0 forces D to
             ' be built for the first element.
-            Call ElemMatrix(J, 0, ICou, E, RNU, Nmat)
+            Call ElemMatrix(J, 0, ICou, E, RNU, MbandNew)
             Call Store()
             If I < 99 Then
                 I = I + 1
@@ -3869,12 +3869,12 @@ Lp30:
         Dim I As Integer
         Dim J As Integer
         Dim Nmm As Integer
-        Dim Nmat As Integer
+        Dim N As Integer
 
         Nmm = 0
         For I = 1 To Npoint
             J = Ndim * (Kcomp(I) - 1)
-            For Nmat = 1 To Ndim
+            For N = 1 To Ndim
                 J = J + 1
                 If Lcomp(J) > 0 Then
                     Nmm = Nmm + 1
@@ -3882,7 +3882,7 @@ Lp30:
                     RMmatb(Lcomp(J)) = RMmatrix(Nmm)
 
                 End If
-            Next Nmat
+            Next N
         Next I
 
     End Sub
@@ -4501,15 +4501,15 @@ Lp30:
 
         Dim S As String
         Dim I, Mm As Integer
-        Dim Sum02, Sum03, Sum04 As Single
+        Dim Sum, Amax, Aelem As Single
 
-        Sum02 = 0.0
-        Sum03 = 0.0
+        Sum = 0.0
+        Amax = 0.0
         For I = 1 To nx
-            Sum04 = Amatrix(1, I)
-            Sum02 = Sum02 + (Sum04 * Evector(I))
-            Sum04 = System.Math.Abs(Sum04)
-            If (Sum04 > Sum03) Then Sum03 = Sum04
+            Aelem = Amatrix(1, I)
+            Sum = Sum + (Aelem * Evector(I))
+            Aelem = System.Math.Abs(Aelem)
+            If (Aelem > Amax) Then Amax = Aelem
         Next I
         ' With KindEigen = 1 each real mode is listed twice, so mode kk is number 2*kk - 1.
         If KindEigen = 1 Then
@@ -4520,9 +4520,9 @@ Lp30:
         S = "＜固有ベクトル＞  No.," + Str(Mm)
         SwK.WriteLine(S)
         SwK.WriteLine("検証誤差比、基準要素絶対値")
-        z4 = Sum02 / Sum03
+        z4 = Sum / Amax
         S = Str(z4) + ","
-        S = S + Space(15 - Len(S)) + Str(Sum03)
+        S = S + Space(15 - Len(S)) + Str(Amax)
         SwK.WriteLine(S)
     End Sub
 
@@ -4539,7 +4539,7 @@ Lp30:
         Dim I As Integer '作業用
         Dim J As Integer '作業用
         Dim L As Integer '作業用
-        Dim MaxIter As Integer '求める固有値の数
+        Dim Neigen As Integer '求める固有値の数
         Dim NMem As Single '空きメモリー
 
         Dim Gbg1 As Graphics
@@ -4576,13 +4576,13 @@ Lp30:
 
         If KindEigen < 2 Then
             I = Norder
-            MaxIter = Mset
+            Neigen = Mset
             ' With KMidFile = 1 the matrix comes from the intermediate file, so AmatSet, AmatSet2
             ' and their MemoryCheck are skipped.
             If KMidFile <> 1 Then Call AmatSet()
         Else
             I = NN
-            MaxIter = 2 * Mset
+            Neigen = 2 * Mset
             If KMidFile <> 1 Then Call AmatSet2()
         End If
         Select Case KMidFile
@@ -4594,7 +4594,7 @@ Lp30:
 
         '      "NumMax" : 固有値の探索対象の最大数
 
-        NumMax = 2 * MaxIter
+        NumMax = 2 * Neigen
         ' NumMax is twice the wanted count, capped at the reduced order for Lanczos and Arnoldi
         ' and at the matrix order for Jacobi.
         If (KindCalc = 1 Or KindCalc = 3) Then
@@ -4603,7 +4603,7 @@ Lp30:
             NumMax = I
         End If
 
-        ReDim Efreq(MaxIter)
+        ReDim Efreq(Neigen)
 
         If KindBalance > 0 Then
             '      バランス処理
@@ -4655,7 +4655,7 @@ Lp30:
 
         '------------------------ 固有ベクトル計算中
 
-        ReDim ZError(MaxIter)
+        ReDim ZError(Neigen)
 
         Call EVecCalc(I)
 

@@ -282,7 +282,7 @@ Public Class FEM3VPos6
 		pen.Width = LineWidth
 		Dim i As Integer
 		Dim n As Integer
-		Dim s, sb, px, py, pxb, pyb As Single
+		Dim sx, sy, px, py, pxb, pyb As Single
 		Dim nlim As Integer
 		If FEM3VCom.KindElem = 0 Then nlim = 8
 		' With hidden surfaces on and no structure drawn, the deformed face itself is filled white
@@ -290,11 +290,11 @@ Public Class FEM3VPos6
 		If FEM3VCom.KrearTreat > 0 And Kstruct = 0 Then
 			For i = 1 To nlim
                 n = FEM3VCom.KsurfPoint(i)
-                sb = Xscreen2(n)
-                s = Yscreen2(n)
-                FEM3VCom.XYCalc(sb, s)
-				FEM3VCom.Xdraw(i) = sb
-				FEM3VCom.Ydraw(i) = s
+                sx = Xscreen2(n)
+                sy = Yscreen2(n)
+                FEM3VCom.XYCalc(sx, sy)
+				FEM3VCom.Xdraw(i) = sx
+				FEM3VCom.Ydraw(i) = sy
 			Next i
 			FEM3VCom.PaintExe(gr, nlim, System.Drawing.Color.White, kind)
 		End If
@@ -367,7 +367,7 @@ Public Class FEM3VPos6
 		rwb = gr.DpiX
         rhb = gr.DpiY
 		Dim rlenmax, rxl, ryb As Single
-		Dim xm0, xm1, ym0, ym1 As Single
+		Dim xmin, xmax, ymin, ymax As Single
         rxl = FEM3VCom.Xupper - FEM3VCom.Xlower
 		Dim deltamax As Single = 0
         ryb = FEM3VCom.Yupper - FEM3VCom.Ylower
@@ -443,11 +443,11 @@ Public Class FEM3VPos6
             FEM3VCom.AxisCheckS(FEM3VCom.KE1, FEM3VCom.KE2, FEM3VCom.XaxisMin, FEM3VCom.XaxisMax, FEM3VCom.YaxisMin, FEM3VCom.YaxisMax, FEM3VCom.Xscreen, FEM3VCom.Yscreen)
             ' The screen range is the union of both shapes, so neither the deformed nor the
             ' undeformed mesh is clipped by DrawScale.
-            FEM3VCom.AxisCheckS(FEM3VCom.KE1, FEM3VCom.KE2, xm0, xm1, ym0, ym1, Xscreen2, Yscreen2)
-			If xm0 < FEM3VCom.XaxisMin Then FEM3VCom.XaxisMin = xm0
-			If xm1 > FEM3VCom.XaxisMax Then FEM3VCom.XaxisMax = xm1
-			If ym0 < FEM3VCom.YaxisMin Then FEM3VCom.YaxisMin = ym0
-            If ym1 > FEM3VCom.YaxisMax Then FEM3VCom.YaxisMax = ym1
+            FEM3VCom.AxisCheckS(FEM3VCom.KE1, FEM3VCom.KE2, xmin, xmax, ymin, ymax, Xscreen2, Yscreen2)
+			If xmin < FEM3VCom.XaxisMin Then FEM3VCom.XaxisMin = xmin
+			If xmax > FEM3VCom.XaxisMax Then FEM3VCom.XaxisMax = xmax
+			If ymin < FEM3VCom.YaxisMin Then FEM3VCom.YaxisMin = ymin
+            If ymax > FEM3VCom.YaxisMax Then FEM3VCom.YaxisMax = ymax
             FEM3VCom.DrawScale(rwb, rhb, rxl, ryb, FEM3VCom.XaxisMin, FEM3VCom.XaxisMax, FEM3VCom.YaxisMin, FEM3VCom.YaxisMax)
 			' KSelem is rebuilt from scratch only for non-rotation redraws. Rotations go through
 			' OuterReset.
@@ -542,7 +542,7 @@ Public Class FEM3VPos6
 
 		Dim s1 As String
         Dim s2, s3, s4 As String
-		Dim k, nb, ml As Integer
+		Dim k, nb, ml, nlen As Integer
 		Dim w, h, d As Single
 		Dim x(3), xs, ys As Single
 		Dim pen As New Drawing.Pen(Color.Purple)
@@ -564,9 +564,8 @@ Public Class FEM3VPos6
         If FEM3VCom.Xupper - xs < 121 Then
             ml = Len(Str(x(1)))
             For k = 2 To 3 Step 1
-                ' From here nb holds a string length, not the node number.
-                nb = Len(Str(x(k)))
-                If nb > ml Then ml = nb
+                nlen = Len(Str(x(k)))
+                If nlen > ml Then ml = nlen
             Next k
             w = FEM3VCom.Xupper - (3 + ml) * 7
             If w < xs Then xs = w
@@ -875,7 +874,7 @@ Public Class FEM3VPos6
 	End Sub
 	Private Sub PictureBox1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-		Dim km, mx0, my0 As Integer
+		Dim km, w, h As Integer
 		Dim xx, yy, dx0, dy0 As Single
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If KeyShift > 0 Then
@@ -922,10 +921,10 @@ Public Class FEM3VPos6
                         Xm1 = e.X : Ym1 = e.Y
                         Dim grs As System.Drawing.Graphics = PictureBox1.CreateGraphics
                         xx = Xmove + Xm1 - Xm0 : yy = Ymove + Ym1 - Ym0
-                        mx0 = CInt(DrawRatio * PicImage.Width)
-                        my0 = CInt(DrawRatio * PicImage.Height)
+                        w = CInt(DrawRatio * PicImage.Width)
+                        h = CInt(DrawRatio * PicImage.Height)
                         grs.Clear(Color.White)
-                        grs.DrawImage(PicImage, xx, yy, mx0, my0)
+                        grs.DrawImage(PicImage, xx, yy, w, h)
                         grs.Dispose()
                     End If
                 End If

@@ -935,7 +935,7 @@ Public Class FEM3VPos6
 	Private Sub PictureBox1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
 
 		Dim k, k0, k1, k2, kp, dx, dy As Integer
-        Dim xc, rmodel, xmin, xmax, ymin, ymax As Single
+        Dim xc, theta, xmin, xmax, ymin, ymax As Single
         Dim TmatB(4, 4) As Single
         Dim grs As System.Drawing.Graphics = PictureBox1.CreateGraphics
 
@@ -953,13 +953,13 @@ Public Class FEM3VPos6
                     ' A drag that stays in the top or bottom 20% band turns about Z at 3 per 50
                     ' pixels, so a 100-pixel drag gives 6, in the same unit as the home view's 30.
                     If (FEM3VCom.Ymouse(1) < ymin And FEM3VCom.Ymouse(2) < ymin) Or (FEM3VCom.Ymouse(1) > ymax And FEM3VCom.Ymouse(2) > ymax) Then
-                        rmodel = 3 * dx / 50
-                        FEM3VCom.TmatrixCalD(0, 0, rmodel, FEM3VCom.TransMat)
+                        theta = 3 * dx / 50
+                        FEM3VCom.TmatrixCalD(0, 0, theta, FEM3VCom.TransMat)
                         FEM3VCom.ModelTrans(FEM3VCom.Npoint, FEM3VCom.Xmodel, FEM3VCom.Ymodel, FEM3VCom.Zmodel)
                         FEM3VCom.ModelTrans(FEM3VCom.Npoint, Xmodel2, Ymodel2, Zmodel2)
                     ElseIf (FEM3VCom.Xmouse(1) < xmin And FEM3VCom.Xmouse(2) < xmin) Or (FEM3VCom.Xmouse(1) > xmax And FEM3VCom.Xmouse(2) > xmax) Then
-                        rmodel = 3 * dy / 50
-                        FEM3VCom.TmatrixCalD(rmodel, 0, 0, FEM3VCom.TransMat)
+                        theta = 3 * dy / 50
+                        FEM3VCom.TmatrixCalD(theta, 0, 0, FEM3VCom.TransMat)
                         FEM3VCom.ModelTrans(FEM3VCom.Npoint, FEM3VCom.Xmodel, FEM3VCom.Ymodel, FEM3VCom.Zmodel)
                         FEM3VCom.ModelTrans(FEM3VCom.Npoint, Xmodel2, Ymodel2, Zmodel2)
                     Else
@@ -971,7 +971,7 @@ Public Class FEM3VPos6
                         Else
                             If xc < PictureBox1.Width Then k0 = 3 Else k0 = 4
                         End If
-                        FEM3VCom.RotateCalc(k0, rmodel)
+                        FEM3VCom.RotateCalc(k0, theta)
                         ' The turn is applied only if k0 is still positive after RotateCalc.
                         If k0 > 0 Then
                             ' Eye elevation in degrees from eye height over eye distance; with
@@ -981,7 +981,7 @@ Public Class FEM3VPos6
                             ' The turn is tilted into the viewing direction: tilt by 90 − EyeAngle
                             ' about X, turn about Z, then tilt back, all folded into one matrix.
                             FEM3VCom.TmatrixCalE(90 - FEM3VCom.EyeAngle, 0, 0, FEM3VCom.TransMat)
-                            FEM3VCom.TmatrixCalD(0, 0, rmodel, TmatB)
+                            FEM3VCom.TmatrixCalD(0, 0, theta, TmatB)
                             FEM3VCom.TmatMulti(FEM3VCom.TransMat, TmatB)
                             FEM3VCom.TmatrixCalE(FEM3VCom.EyeAngle - 90, 0, 0, FEM3VCom.TransMat)
                             FEM3VCom.TmatMulti(TmatB, FEM3VCom.TransMat)

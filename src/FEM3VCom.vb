@@ -1628,7 +1628,7 @@ Public Sub JacobElem(ByVal ie As Integer, ByVal numg As Integer, ByRef dj As Sin
     '
     '   Calcurate dx/dx
     '
-    For j = 1 To 20
+    For j = 1 To jxe
         For k = 1 To 3
             bb = RinvJ(k, 1) * Ds(j) + RinvJ(k, 2) * Dt(j)
             bb = (bb + RinvJ(k, 3) * Du(j)) / dj
